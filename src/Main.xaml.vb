@@ -1,0 +1,8 @@
+Imports System.Windows
+Imports System.Windows.Controls
+Imports System.Windows.Media.Animation
+Partial Public Class Main
+    Inherits System.Windows.Window
+
+
+End Class

@@ -1,0 +1,70 @@
+Module markup
+    ''' <summary>
+    ''' separated functions comment: if user add Markup to document or highlight a verse then this function save loc of these verses in "overlay" table 
+    ''' </summary>
+    ''' <param name="translatename">translatename as number(byte)</param>
+    ''' <param name="Book">BEC</param>
+    ''' <param name="chapter">Bec</param>
+    ''' <param name="st">start verse</param>
+    ''' <param name="en">end verse</param>
+    ''' <param name="action">Type of Markup Addname of Function(1-n)as string(50) example "highlight"</param>
+    ''' <remarks></remarks>
+    Public Sub SaveMarkup(ByVal translatename As Byte, ByVal Book As Integer, ByVal chapter As Integer, ByVal st As Integer, ByVal en As Integer, ByVal action As String)
+
+
+        Dim AdoCon As New ADODB.Connection
+        Dim ConPath As String
+        Dim adorecset As New ADODB.Recordset
+        Dim strsql As String = String.Empty
+        ConPath = String.Empty
+        EncryptFile.unlock(AppDomain.CurrentDomain.BaseDirectory & "brariren\" & CheckFolderandFile.folderpath(1) & "\markup.dat")
+        ConPath = "PROVIDER=Microsoft.Jet.OLEDB.4.0;DATA SOURCE=" & AppDomain.CurrentDomain.BaseDirectory & "brariren\" & CheckFolderandFile.folderpath(1) & "\markup.dat"
+        AdoCon.Open(ConPath)
+        ' Single quotes in action are doubled so the text stays one SQL string literal.
+        strsql = " SELECT * FROM  Overlay where ( translatetab =" & translatename & ") And ( book =" & Book & ") And ( chapter =" & chapter & ") And ( st =" & st & ") And ( en =" & en & ") And ( action ='" & Replace(action, "'", "''") & "' ) "
+        adorecset.Open(strsql, AdoCon, 1, 3)
+        ' A row is added only when all six columns match nothing, so saving the same markup twice
+        ' stores one row.
+        If adorecset.RecordCount = 0 Then
+            adorecset.AddNew()
+            adorecset.Fields("translatetab").Value = translatename
+            adorecset.Fields("book").Value = Book
+            adorecset.Fields("chapter").Value = chapter
+            adorecset.Fields("st").Value = st
+            adorecset.Fields("en").Value = en
+            adorecset.Fields("action").Value = action
+            adorecset.Update()
+        End If
+        adorecset.Close()
+        AdoCon.Close()
+        EncryptFile.unlock(AppDomain.CurrentDomain.BaseDirectory & "brariren\" & CheckFolderandFile.folderpath(1) & "\markup.dat")
+
+    End Sub
+    ''' <summary>
+    ''' this function remove verse to Overlay Table if the different user select Remove command function
+    ''' </summary>
+    ''' <param name="translatename">translatename as number(byte)</param>
+    ''' <param name="Book">BEC</param>
+    ''' <param name="chapter">Bec</param>
+    ''' <param name="st"> start verse</param>
+    ''' <param name="en"> end verse</param>
+    ''' <remarks></remarks>
+    Public Sub DeleteMarkup(ByVal translatename As String, ByVal Book As Integer, ByVal chapter As Integer, ByVal st As Integer, ByVal en As Integer)
+
+        Dim AdoCon As New ADODB.Connection
+        Dim ConPath As String
+        Dim adorecset As New ADODB.Recordset
+        Dim strsql As String = String.Empty
+        ConPath = String.Empty
+        EncryptFile.unlock(AppDomain.CurrentDomain.BaseDirectory & "brariren\" & CheckFolderandFile.folderpath(1) & "\markup.dat")
+        ConPath = "PROVIDER=Microsoft.Jet.OLEDB.4.0;DATA SOURCE=" & AppDomain.CurrentDomain.BaseDirectory & "brariren\" & CheckFolderandFile.folderpath(1) & "\markup.dat"
+        AdoCon.Open(ConPath)
+        ' Removes every markup of any action whose range lies inside st..en. For example st=3,
+        ' en=7 removes 4-6 but not 2-5.
+        strsql = " Delete * FROM  Overlay where ( translatetab =" & Val(translatename) & ") And ( book =" & Book & ") And ( chapter =" & chapter & ") And ( st >=" & st & ") And ( en <=" & en & ")"
+        adorecset.Open(strsql, AdoCon, 1, 3)
+        AdoCon.Close()
+        EncryptFile.unlock(AppDomain.CurrentDomain.BaseDirectory & "brariren\" & CheckFolderandFile.folderpath(1) & "\markup.dat")
+
+    End Sub
+End Module
