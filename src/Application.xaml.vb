@@ -6,4 +6,12 @@ Imports System.Windows
 ''' </summary>
 Class Application
 
+    ''' <summary>
+    ''' My.Application.Info: the version and titles of this program's assembly.
+    ''' </summary>
+    Friend ReadOnly Property Info() As ApplicationServices.AssemblyInfo
+        Get
+            Return New ApplicationServices.AssemblyInfo(Reflection.Assembly.GetExecutingAssembly())
+        End Get
+    End Property
 End Class

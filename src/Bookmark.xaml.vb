@@ -221,6 +221,12 @@ Partial Public Class Bookmark
         End Try
     End Sub
  
+    ''' <summary>
+    ''' The same verses as the parallel-verse window shows, for this copy of that window.
+    ''' </summary>
+    Private Sub filldata()
+        parallelverse.filldata(Translatelist, Bookmarktext, Chapter, Verse1, Verse2, VerseText)
+    End Sub
     Private Sub Clear_Click(ByVal sender As Object, ByVal e As System.Windows.RoutedEventArgs) Handles Clear.Click
         On Error Resume Next
         VerseText.Blocks.Clear()

@@ -6,6 +6,11 @@ Public Module CheckFolderandFile
     'Structure and fill of bible data file
     Public Structure BibleFileDetail
         Dim FileName, TabName, TabToolTip, lan As String
+        ''' <summary>
+        ''' The file's full path, its details from the info table, and the colour (a brush name) its
+        ''' text takes in the compare view.
+        ''' </summary>
+        Dim AddressBible, BibleInfo, color As String
         Dim type As Byte
     End Structure
     ''' <summary>
@@ -66,7 +71,7 @@ Public Module CheckFolderandFile
         For Each file In fileInfo
             ' The match is on the last lenght characters and is case-sensitive, so with lenght 4
             ' "x.bemx" ends in "bemx" and is not counted as ".bem".
-            If Not Strings.Right(file.ToString, lenght) = extension Then
+            If Not Strings.Right(file.Name, lenght) = extension Then
                 count -= 1
             End If
         Next
@@ -75,10 +80,11 @@ Public Module CheckFolderandFile
         ReDim biblefilename(count)
         count = 0
         For Each file In fileInfo
-            If Strings.Right(file.ToString, lenght) = extension Then
-                biblefilename(count).FileName = file.ToString
+            If Strings.Right(file.Name, lenght) = extension Then
+                biblefilename(count).FileName = file.Name
+                biblefilename(count).AddressBible = str + "\" + biblefilename(count).FileName
                 unlock(str + "\" + biblefilename(count).FileName)
-                If Strings.Right(file.ToString, lenght) = ".bem" Then
+                If Strings.Right(file.Name, lenght) = ".bem" Then
                     constring = "PROVIDER=Microsoft.Jet.OLEDB.4.0;DATA SOURCE=" + str + "\" + biblefilename(count).FileName
                 Else
                     constring = "PROVIDER=Microsoft.ACE.OLEDB.12.0;DATA SOURCE=" + str + "\" + biblefilename(count).FileName + ";Jet OLEDB:Database Password=" & Trim(dbpass) & ";Jet OLEDB:Encrypt Database=true;"
@@ -91,6 +97,7 @@ Public Module CheckFolderandFile
                 For j = 1 To rs.RecordCount
                     biblefilename(count).TabName = rs.Fields("Name").Value
                     biblefilename(count).TabToolTip = rs.Fields("bibleinfo").Value
+                    biblefilename(count).BibleInfo = rs.Fields("bibleinfo").Value
                     biblefilename(count).lan = rs.Fields("language").Value
                     biblefilename(count).type = rs.Fields("type").Value
                     rs.MoveNext()
@@ -116,17 +123,17 @@ Public Module CheckFolderandFile
 
         count = fileInfo.Count
         For Each file In fileInfo
-            If Not Strings.Right(file.ToString, lenght) = extension Then
+            If Not Strings.Right(file.Name, lenght) = extension Then
                 count -= 1
             End If
         Next
         ReDim Commentaryfilename(count)
         count = 0
         For Each file In fileInfo
-            If Strings.Right(file.ToString, lenght) = extension Then
-                Commentaryfilename(count).FileName = file.ToString
+            If Strings.Right(file.Name, lenght) = extension Then
+                Commentaryfilename(count).FileName = file.Name
                 unlock(str + "\" + Commentaryfilename(count).FileName)
-                If Strings.Right(file.ToString, lenght) = ".cem" Then
+                If Strings.Right(file.Name, lenght) = ".cem" Then
                     constring = "PROVIDER=Microsoft.Jet.OLEDB.4.0;DATA SOURCE=" + str + "\" + Commentaryfilename(count).FileName
                 Else
                     constring = "PROVIDER=Microsoft.ACE.OLEDB.12.0;DATA SOURCE=" + str + "\" + Commentaryfilename(count).FileName + ";Jet OLEDB:Database Password=" & Trim(dbpass) & ";Jet OLEDB:Encrypt Database=true;"
@@ -164,15 +171,15 @@ Public Module CheckFolderandFile
 
         count = fileInfo.Count
         For Each file In fileInfo
-            If Not Strings.Right(file.ToString, lenght) = extension Then
+            If Not Strings.Right(file.Name, lenght) = extension Then
                 count -= 1
             End If
         Next
         ReDim MapFiles(count)
         count = 0
         For Each file In fileInfo
-            If Strings.Right(file.ToString, lenght) = extension Then
-                MapFiles(count).FileName = file.ToString
+            If Strings.Right(file.Name, lenght) = extension Then
+                MapFiles(count).FileName = file.Name
                 count += 1
             End If
         Next
@@ -190,17 +197,17 @@ Public Module CheckFolderandFile
 
         count = fileInfo.Count
         For Each file In fileInfo
-            If Not Strings.Right(file.ToString, lenght) = extension Then
+            If Not Strings.Right(file.Name, lenght) = extension Then
                 count -= 1
             End If
         Next
         ReDim biblefilenameVisibility(count)
         count = 0
         For Each file In fileInfo
-            If Strings.Right(file.ToString, lenght) = extension Then
-                biblefilenameVisibility(count).FileName = file.ToString
+            If Strings.Right(file.Name, lenght) = extension Then
+                biblefilenameVisibility(count).FileName = file.Name
                 unlock(str + "\" + biblefilenameVisibility(count).FileName)
-                If Strings.Right(file.ToString, lenght) = extension Then
+                If Strings.Right(file.Name, lenght) = extension Then
                     constring = "PROVIDER=Microsoft.Jet.OLEDB.4.0;DATA SOURCE=" + str + "\" + biblefilenameVisibility(count).FileName
                 Else
                     constring = "PROVIDER=Microsoft.ACE.OLEDB.12.0;DATA SOURCE=" + str + "\" + biblefilenameVisibility(count).FileName + ";Jet OLEDB:Database Password=" & Trim(dbpass) & ";Jet OLEDB:Encrypt Database=true;"
@@ -414,6 +421,14 @@ Module SaveandLoad
             BibleChapterandVerseInfo.Versenumber = "16"
         End Try
     End Sub
+
+    ''' <summary>
+    ''' The language of the book names (1 English, 2 Persian, 3 Arabic), kept in the Windows
+    ''' registry; Persian, the language of the program, while none is set.
+    ''' </summary>
+    Public Function windowsRegistersReader() As String
+        Return If(Microsoft.Win32.Registry.GetValue("HKEY_CURRENT_USER\Software\Brariren", "Language", "2"), "2")
+    End Function
 
 
 End Module

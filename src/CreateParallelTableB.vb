@@ -39,11 +39,12 @@ Module CreateParallelTableB
             Dim countNumparallelCombox As Byte
 
 
-            myNumparallelBook = FastAccessBook.Text
-            myNumparallelChapter = FastAccessChapter.Text
-            myNumparallelverse = FastAccessVerse.Text
+            Dim VNumber As Byte
+            myNumparallelBook = winmain.FastAccessBook.Text
+            myNumparallelChapter = winmain.FastAccessChapter.Text
+            myNumparallelverse = winmain.FastAccessVerse.Text
 
-            countNumparallelCombox = sortArrayparallel()
+            countNumparallelCombox = winmain.SortArrayParallel()
 
 
             ' Translation 0 is always printed first. The extra ones, 1 to countNumparallelCombox,
@@ -66,7 +67,7 @@ Module CreateParallelTableB
                 Textparallel1verse = readerverse2(CLng(3), CStr(SaveandLoad.windowsRegistersReader), _
                        CheckFolderandFile.biblefilename(0).AddressBible, myNumparallelBook, myNumparallelChapter, VNumber)
 
-                TextboxParalleManualy(CStr(SaveandLoad.windowsRegistersReader), Dispatcher, TextParallel, Textparallel1ans, Textparallel1rank, Textparallel1namebook, _
+                TextboxParalleManualy(CStr(SaveandLoad.windowsRegistersReader), winmain.Dispatcher, winmain.TextParallel, Textparallel1ans, Textparallel1rank, Textparallel1namebook, _
                                 Textparallel1verse, Textparallel1chapter, CStr(CheckFolderandFile.biblefilename(0).color), CheckFolderandFile.biblefilename(0).TabName, CheckFolderandFile.biblefilename(0).BibleInfo, CheckFolderandFile.biblefilename(0).AddressBible, myNumparallelBook)
 
 
@@ -92,7 +93,7 @@ Module CreateParallelTableB
                         Textparallel1verse = readerverse2(CLng(3), CStr(SaveandLoad.windowsRegistersReader), _
                                CheckFolderandFile.biblefilename(i).AddressBible, myNumparallelBook, myNumparallelChapter, VNumber)
 
-                        TextboxParalleManualy(CStr(SaveandLoad.windowsRegistersReader), Dispatcher, TextParallel, Textparallel1ans, Textparallel1rank, Textparallel1namebook, _
+                        TextboxParalleManualy(CStr(SaveandLoad.windowsRegistersReader), winmain.Dispatcher, winmain.TextParallel, Textparallel1ans, Textparallel1rank, Textparallel1namebook, _
                                         Textparallel1verse, Textparallel1chapter, CStr(CheckFolderandFile.biblefilename(i).color), CheckFolderandFile.biblefilename(i).TabName, CheckFolderandFile.biblefilename(i).BibleInfo, CheckFolderandFile.biblefilename(i).AddressBible, myNumparallelBook)
 
 
@@ -111,6 +112,70 @@ Module CreateParallelTableB
 
     End Sub
 
+    ''' <summary>
+    ''' The number of a book given by its name in the language lan (1 English, else Persian), or
+    ''' by its number.
+    ''' </summary>
+    Private Function BookOf(ByVal lan As String, ByVal book As String) As Byte
+        If IsNumeric(book) Then Return CByte(book)
+        If lan = "1" Then Return BibleChapterandVerseInfo.selectbooknumber(Trim(book))
+        Return BibleChapterandVerseInfo.selectbooknumber_FA(Trim(book))
+    End Function
 
+    ''' <summary>
+    ''' Opens the translation file at address, reads the verses of the chapter (only the given
+    ''' verse when verse is not 0) and hands them to work; the file is locked again after.
+    ''' </summary>
+    Private Function ReadChapter(ByVal lan As String, ByVal address As String, ByVal book As String, ByVal chapter As String, ByVal verse As Integer, ByVal work As Func(Of ADODB.Recordset, Object)) As Object
+        Dim cn As New ADODB.Connection
+        Dim rs As New ADODB.Recordset
+        Dim cmd As New ADODB.Command
+        EncryptFile.unlock(address)
+        Try
+            cn.Open("PROVIDER=Microsoft.Jet.OLEDB.4.0;DATA SOURCE=" & address)
+            cmd.ActiveConnection = cn
+            cmd.CommandText = " SELECT * FROM  Bible where ( Book = ? ) And ( Chapter = ? ) And ( ? = 0 Or Verse = ? ) order by verse "
+            For Each value As Integer In {BookOf(lan, book), Val(chapter), verse, verse}
+                cmd.Parameters.Append(cmd.CreateParameter("", ADODB.DataTypeEnum.adInteger, ADODB.ParameterDirectionEnum.adParamInput, 4, value))
+            Next
+            rs.Open(cmd, , ADODB.CursorTypeEnum.adOpenKeyset, ADODB.LockTypeEnum.adLockOptimistic)
+            Return work(rs)
+        Finally
+            If cn.State = ADODB.ObjectStateEnum.adStateOpen Then cn.Close()
+            EncryptFile.unlock(address)
+        End Try
+    End Function
+
+    ''' <summary>
+    ''' How many verses the chapter has in the translation file at address.
+    ''' </summary>
+    Public Function NumberOfVerse(ByVal lan As String, ByVal address As String, ByVal book As String, ByVal chapter As String) As Integer
+        Return ReadChapter(lan, address, book, chapter, 0, Function(rs) rs.RecordCount)
+    End Function
+
+    ''' <summary>
+    ''' One column of a verse: 0 its text, 1 its book number, 2 its chapter, 3 its verse, 4 its
+    ''' book's name; "" when the translation lacks the verse.
+    ''' </summary>
+    Public Function readerverse2(ByVal column As Long, ByVal lan As String, ByVal address As String, ByVal book As String, ByVal chapter As String, ByVal verse As Integer) As String
+        Return ReadChapter(lan, address, book, chapter, verse, Function(rs)
+                                                                  If rs.RecordCount = 0 Then Return ""
+                                                                  If column = 4 Then Return If(lan = "1", NameBook_EN(rs.Fields("Book").Value), NameBook_Fa(rs.Fields("Book").Value))
+                                                                  Return CStr(rs.Fields({"Scripture", "Book", "Chapter", "Verse"}(column)).Value)
+                                                              End Function)
+    End Function
+
+    ''' <summary>
+    ''' Adds one verse of one translation to the compare text on the window's thread: reference and
+    ''' text, in the translation's colour when it has one, its name and details as the tooltip.
+    ''' </summary>
+    Public Sub TextboxParalleManualy(ByVal lan As String, ByVal dispatcher As System.Windows.Threading.Dispatcher, ByVal text As System.Windows.Documents.FlowDocument, ByVal ans As String, ByVal rank As String, ByVal namebook As String, ByVal verse As String, ByVal chapter As String, ByVal color As String, ByVal tabname As String, ByVal bibleinfo As String, ByVal address As String, ByVal book As String)
+        dispatcher.Invoke(Sub()
+                              Dim para As New System.Windows.Documents.Paragraph(New System.Windows.Documents.Run(namebook & " " & chapter & ":" & verse & "   " & ans))
+                              If color <> "" Then para.Foreground = New System.Windows.Media.BrushConverter().ConvertFromString(color)
+                              para.ToolTip = tabname & " - " & bibleinfo
+                              text.Blocks.Add(para)
+                          End Sub)
+    End Sub
 
 End Module

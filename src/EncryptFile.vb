@@ -38,12 +38,12 @@ Module EncryptFile
 
         For Each oFile As IO.FileInfo In oFiles
             ' Compares the last lenght characters. For ".dat", lenght must be 4.
-            If Microsoft.VisualBasic.Right(oFile.ToString, lenght) = Inputextension Then
+            If Microsoft.VisualBasic.Right(oFile.Name, lenght) = Inputextension Then
                 ' Takes the text before the first dot, so "a.b.mdb" becomes "a" plus
                 ' OutoutExtension.
-                Dim myString As String() = Microsoft.VisualBasic.Split(oFile.ToString, ".")
+                Dim myString As String() = Microsoft.VisualBasic.Split(oFile.Name, ".")
                 ' Path is joined directly to the name, so it must end with a separator.
-                My.Computer.FileSystem.RenameFile(Path & oFile.ToString, myString(0) & OutoutExtension)
+                My.Computer.FileSystem.RenameFile(Path & oFile.Name, myString(0) & OutoutExtension)
             End If
 
         Next
@@ -69,25 +69,25 @@ Module EncryptFile
         dii = New System.IO.DirectoryInfo(Path)
         NamefileArray = dii.GetFiles
         For Each FName In NamefileArray
-            If Microsoft.VisualBasic.Right(FName.ToString, lenght) = Inputextension Then
+            If Microsoft.VisualBasic.Right(FName.Name, lenght) = Inputextension Then
 
 
                 If Inputextension = ".jpm" Then
 
 
                     ' .jpm files are toggled directly without being opened through Jet first.
-                    unlock(Path & FName.ToString)
+                    unlock(Path & FName.Name)
 
                 Else
 
-                    Con_Path = "PROVIDER=Microsoft.Jet.OLEDB.4.0;DATA SOURCE=" & Path & FName.ToString
+                    Con_Path = "PROVIDER=Microsoft.Jet.OLEDB.4.0;DATA SOURCE=" & Path & FName.Name
                     ado_Con.Open(Con_Path)
                     ' Err is still set from an earlier failure in this loop when the next Open
                     ' succeeds.
                     If Err.Number = -2147467259 Then
-                        unlock(Path & FName.ToString)
+                        unlock(Path & FName.Name)
                     Else
-                        unlock(Path & FName.ToString)
+                        unlock(Path & FName.Name)
                     End If
 
 

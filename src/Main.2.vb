@@ -153,7 +153,7 @@ Partial Public Class Main
             TextParallel.Blocks.Clear()
             TextParallel.FontSize = 18
 
-            RecentBook.SaveRecent()
+            Global.Brariren.RecentBook.SaveRecent()
 
             Loadrecent()
             titlebar()
@@ -209,7 +209,7 @@ Partial Public Class Main
             TextParallel.Blocks.Clear()
 
             TextParallel.FontSize = 18
-            RecentBook.SaveRecent()
+            Global.Brariren.RecentBook.SaveRecent()
 
             Loadrecent()
 

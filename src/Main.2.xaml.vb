@@ -282,7 +282,7 @@ Partial Public Class Main
             AddVerse(fd(tab - 1))
             LoadMarkup(tab, BibleChapterandVerseInfo.Booknumber, BibleChapterandVerseInfo.Bookchapter)
             fd(tab - 1).Focus()
-            RecentBook.SaveRecent()
+            Global.Brariren.RecentBook.SaveRecent()
             titlebar()
             Addreferenceforfiesttime()
             ' The parallel view is refreshed only while its pane is showing.

@@ -127,7 +127,7 @@ Partial Public Class Main
         p4.Inlines.Add(hlink4)
         fdRef(0).Blocks.Add(p4)
         'added for remember recent
-        RecentBook.SaveRecent()
+        Global.Brariren.RecentBook.SaveRecent()
         FastAccessBook.Text = BibleChapterandVerseInfo.NameBook_Fa(CInt(BibleChapterandVerseInfo.Booknumber))
         FastAccessChapter.Text = BibleChapterandVerseInfo.Bookchapter
         FastAccessVerse.Text = BibleChapterandVerseInfo.Versenumber
@@ -306,7 +306,7 @@ Partial Public Class Main
             LoadMarkup(CStr(tabno - 1), CInt(BibleChapterandVerseInfo.Booknumber), CInt(BibleChapterandVerseInfo.Bookchapter))
             fd(tabno - 1).Blocks.FirstBlock.FlowDirection = System.Windows.FlowDirection.RightToLeft
             fd(tabno - 1).Focus()
-            RecentBook.SaveRecent()
+            Global.Brariren.RecentBook.SaveRecent()
             Loadrecent()
             titlebar()
             ' This runs after the verse info is updated, so the cross-reference panel rebuilds for

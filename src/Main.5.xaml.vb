@@ -105,7 +105,7 @@ Partial Public Class Main
         End If
 
         TextParallel.Blocks.FirstBlock.FlowDirection = FlowDirection.RightToLeft
-        TextParallel.Blocks(1).FlowDirection = FlowDirection.RightToLeft
+        TextParallel.Blocks.ElementAt(1).FlowDirection = FlowDirection.RightToLeft
     End Sub
 
     Sub showparallel()

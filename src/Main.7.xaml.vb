@@ -127,7 +127,7 @@ Partial Public Class Main
         Return position
     End Function
     Private Sub RibbonGroup_LaunchDialog(sender As Object, e As RadRoutedEventArgs)
-        RadWindow.Alert("Show Group Options")
+        Telerik.Windows.Controls.RadWindow.Alert("Show Group Options")
     End Sub
     Private Sub QuickStyles_ActivatePreview(sender As Object, e As RadRoutedEventArgs)
         Dim item As RadGalleryItem = TryCast(e.OriginalSource, RadGalleryItem)

@@ -12,7 +12,7 @@ Partial Public Class Main
 
 #Region "Objects"
 
-    Public tab() As Brariren.MainTab
+    Public tab() As Brariren.Pan
     Public Shared fd() As TabDoc
     Public fdr() As TabDocReader
     Public fdrRef() As RefTabDocReader
@@ -38,104 +38,6 @@ Partial Public Class Main
     Private pathbackup As String
     Private pathRestore As String
 
-    Friend WithEvents OnLoaded1_BeginStoryboard As System.Windows.Media.Animation.BeginStoryboard
-    Friend WithEvents MainGrid As System.Windows.Controls.Grid
-    Friend WithEvents TopBorder As System.Windows.Controls.Border
-    Friend WithEvents radRibbonBar1 As Telerik.Windows.Controls.RadRibbonBar
-    Friend WithEvents recentbook As Telerik.Windows.Controls.RadGroupHeader
-    Friend WithEvents recent1 As Telerik.Windows.Controls.RadRibbonButton
-    Friend WithEvents recent2 As Telerik.Windows.Controls.RadRibbonButton
-    Friend WithEvents recent3 As Telerik.Windows.Controls.RadRibbonButton
-    Friend WithEvents recent4 As Telerik.Windows.Controls.RadRibbonButton
-    Friend WithEvents recent5 As Telerik.Windows.Controls.RadRibbonButton
-    Friend WithEvents recent6 As Telerik.Windows.Controls.RadRibbonButton
-    Friend WithEvents recent7 As Telerik.Windows.Controls.RadRibbonButton
-    Friend WithEvents recent8 As Telerik.Windows.Controls.RadRibbonButton
-    Friend WithEvents recent9 As Telerik.Windows.Controls.RadRibbonButton
-    Friend WithEvents recent10 As Telerik.Windows.Controls.RadRibbonButton
-    Friend WithEvents recent11 As Telerik.Windows.Controls.RadRibbonButton
-    Friend WithEvents recent12 As Telerik.Windows.Controls.RadRibbonButton
-    Friend WithEvents recent13 As Telerik.Windows.Controls.RadRibbonButton
-    Friend WithEvents recent14 As Telerik.Windows.Controls.RadRibbonButton
-    Friend WithEvents recent15 As Telerik.Windows.Controls.RadRibbonButton
-    Friend WithEvents RadButton1 As Telerik.Windows.Controls.RadButton
-    Friend WithEvents ImportBiblefile As Telerik.Windows.Controls.RadRibbonButton
-    Friend WithEvents Backup As Telerik.Windows.Controls.RadRibbonButton
-    Friend WithEvents Restore As Telerik.Windows.Controls.RadRibbonButton
-    Friend WithEvents Print As Telerik.Windows.Controls.RadRibbonButton
-    Friend WithEvents ListNote As Telerik.Windows.Controls.RadRibbonButton
-    Friend WithEvents ExportNoteButton As Telerik.Windows.Controls.RadRibbonButton
-    Friend WithEvents ImportNotefromEXPfile As Telerik.Windows.Controls.RadRibbonButton
-    Friend WithEvents postinfacebook As Telerik.Windows.Controls.RadRibbonButton
-    Friend WithEvents ManageBible As Telerik.Windows.Controls.RadRibbonButton
-    Friend WithEvents undo As Telerik.Windows.Controls.RadRibbonButton
-    Friend WithEvents redo As Telerik.Windows.Controls.RadRibbonButton
-    Friend WithEvents PrintIcononTop As Telerik.Windows.Controls.RadRibbonButton
-    Friend WithEvents RadRibbonButton7 As Telerik.Windows.Controls.RadRibbonButton
-    Friend WithEvents RadRibbonButton8 As Telerik.Windows.Controls.RadRibbonButton
-    Friend WithEvents BoldButton As Telerik.Windows.Controls.RadRibbonButton
-    Friend WithEvents ItalicButton As Telerik.Windows.Controls.RadRibbonButton
-    Friend WithEvents UnderlineButton As Telerik.Windows.Controls.RadRibbonButton
-    Friend WithEvents RadRibbonToggleButton1 As Telerik.Windows.Controls.RadRibbonButton
-    Friend WithEvents RadRibbonButton1 As Telerik.Windows.Controls.RadRibbonButton
-    Friend WithEvents RadRibbonButton2 As Telerik.Windows.Controls.RadRibbonButton
-    Friend WithEvents RadRibbonButton5 As Telerik.Windows.Controls.RadRibbonButton
-    Friend WithEvents RadRibbonButton6 As Telerik.Windows.Controls.RadRibbonButton
-    Friend WithEvents RadRibbonButton3 As Telerik.Windows.Controls.RadRibbonButton
-    Friend WithEvents BibleMap As Telerik.Windows.Controls.RadRibbonButton
-    Friend WithEvents BibleInfoButton As Telerik.Windows.Controls.RadRibbonButton
-    Friend WithEvents BookIntroduction As Telerik.Windows.Controls.RadRibbonButton
-    Friend WithEvents BookmarkVerse As Telerik.Windows.Controls.RadRibbonButton
-    Friend WithEvents ShowParallelVerse As Telerik.Windows.Controls.RadRibbonButton
-    Friend WithEvents FastAccessBook As Telerik.Windows.Controls.RadRibbonComboBox
-    Friend WithEvents FastAccessChapter As System.Windows.Controls.TextBox
-    Friend WithEvents FastAccessVerse As System.Windows.Controls.TextBox
-    Friend WithEvents RadRibbonButton13 As Telerik.Windows.Controls.RadRibbonButton
-    Friend WithEvents RadRibbonButton12 As Telerik.Windows.Controls.RadRibbonButton
-    Friend WithEvents RadRibbonButton11 As Telerik.Windows.Controls.RadRibbonButton
-    Friend WithEvents Downloadmap As Telerik.Windows.Controls.RadRibbonButton
-    Friend WithEvents AboutusButton As Telerik.Windows.Controls.RadRibbonButton
-    Friend WithEvents HomePageButton As Telerik.Windows.Controls.RadRibbonButton
-    Friend WithEvents LiveSupportButton As Telerik.Windows.Controls.RadRibbonButton
-    Friend WithEvents MainBorder As System.Windows.Controls.Border
-    Friend WithEvents MainDocking As Telerik.Windows.Controls.RadDocking
-    Friend WithEvents MainRadGroupPane3 As Telerik.Windows.Controls.RadPaneGroup
-    Friend WithEvents MainRadGroupPanel As Telerik.Windows.Controls.RadPaneGroup
-    Friend WithEvents RightDock As Telerik.Windows.Controls.RadSplitContainer
-    Friend WithEvents RightGroup As Telerik.Windows.Controls.RadPaneGroup
-    Friend WithEvents BookTreePan As Telerik.Windows.Controls.RadPane
-    Friend WithEvents BookTree As Telerik.Windows.Controls.RadTreeView
-    Friend WithEvents BottomDock As Telerik.Windows.Controls.RadSplitContainer
-    Friend WithEvents BottomGroup As Telerik.Windows.Controls.RadPaneGroup
-    Friend WithEvents EditorPan As Telerik.Windows.Controls.RadPane
-    Friend WithEvents ParallelCompare As Telerik.Windows.Controls.RadPane
-    Friend WithEvents PrintParallel As System.Windows.Controls.Button
-    Friend WithEvents ParallelShow As System.Windows.Controls.Button
-    Friend WithEvents Parallel1 As System.Windows.Controls.ComboBox
-    Friend WithEvents Parallel2 As System.Windows.Controls.ComboBox
-    Friend WithEvents Parallel3 As System.Windows.Controls.ComboBox
-    Friend WithEvents Parallel4 As System.Windows.Controls.ComboBox
-    Friend WithEvents Parallel5 As System.Windows.Controls.ComboBox
-    Friend WithEvents fdrParallel As System.Windows.Controls.FlowDocumentReader
-    Friend WithEvents TextParallel As System.Windows.Documents.FlowDocument
-    Friend WithEvents ComentaryPan As Telerik.Windows.Controls.RadPane
-    Friend WithEvents Comentarytree As Telerik.Windows.Controls.RadTreeView
-    Friend WithEvents Comentarytext As System.Windows.Controls.RichTextBox
-    Friend WithEvents comentarynote As System.Windows.Documents.FlowDocument
-    Friend WithEvents Radfacebook As Telerik.Windows.Controls.RadPane
-    Friend WithEvents Browser As System.Windows.Controls.WebBrowser
-    Friend WithEvents SearchPan As Telerik.Windows.Controls.RadPane
-    Friend WithEvents SearchTXT As System.Windows.Controls.TextBox
-    Friend WithEvents Searchbtm As System.Windows.Controls.Button
-    Friend WithEvents rtb As System.Windows.Controls.FlowDocumentReader
-    Friend WithEvents SearchResults As System.Windows.Documents.FlowDocument
-    Friend WithEvents CheckBoxSubject As System.Windows.Controls.CheckBox
-    Friend WithEvents Az As System.Windows.Controls.ComboBox
-    Friend WithEvents Ta As System.Windows.Controls.ComboBox
-    Friend WithEvents Tarjome As System.Windows.Controls.ComboBox
-    Friend WithEvents limitbible As System.Windows.Controls.ComboBox
-    Friend WithEvents SearchStyle As System.Windows.Controls.ComboBox
-    Friend WithEvents Button1 As System.Windows.Controls.Button
 #End Region
 
 #Region "Main"
@@ -147,7 +49,7 @@ Partial Public Class Main
     ''' <summary>
     ''' Fills the fast-access book list from booklist.dat. Because of On Error Resume Next, a
     ''' failing step is skipped rather than stopping the routine. If the file is missing, the list
-    ''' stays empty and lock still runs.
+    ''' stays empty and the second unlock, which locks it again, still runs.
     ''' </summary>
     Private Sub fillfastaccessbook()
         On Error Resume Next
@@ -187,7 +89,7 @@ Partial Public Class Main
         RsOrder.Close()
 
         cn.Close()
-        lock(AppDomain.CurrentDomain.BaseDirectory & "brariren\data\booklist.dat")
+        unlock(AppDomain.CurrentDomain.BaseDirectory & "brariren\data\booklist.dat")
 
     End Sub
     ''' <summary>
@@ -234,7 +136,7 @@ Partial Public Class Main
         RsOrder.Close()
 
         cn.Close()
-        lock(AppDomain.CurrentDomain.BaseDirectory & "brariren\data\booklist.dat")
+        unlock(AppDomain.CurrentDomain.BaseDirectory & "brariren\data\booklist.dat")
     End Function
     ''' <summary>
     ''' Startup sequence called from Main_Loaded. Any exception ends the remaining steps at once, so
@@ -267,7 +169,7 @@ Partial Public Class Main
             Dim NumberfosortParallel As Byte = SortArrayParallel()
             TextParallel.Blocks.Clear()
             TextParallel.FontSize = 18
-            CreateParallelTableB.CreateParallelTableb(NumberfosortParallel)
+            CreateParallelTableb(NumberfosortParallel)
             Dim numTabActive As Byte
             ' A zero from giveTab is treated as tab 1, because fd is indexed by tab number minus
             ' one and index -1 would throw.

@@ -596,7 +596,7 @@ Partial Public Class Main
         ' Errors are ignored, so a window that fails to build simply does not appear.
         On Error Resume Next
 
-        Dim BookmarkWindow As New Bookmark()
+        Dim BookmarkWindow As New parallelverse()
         BookmarkWindow.Owner = Me
         BookmarkWindow.Show()
     End Sub

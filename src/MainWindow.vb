@@ -46,7 +46,6 @@ Partial Public Class Main
     ''' <summary>
     ''' Being Protected, these delegate types can also be used by classes derived from this window.
     ''' </summary>
-    Protected Delegate Sub DelegateVisibleHelp()
     Protected Delegate Sub DelegateSearch()
     Protected Delegate Sub Nextdelegate()
     Protected Delegate Sub BackupDel()

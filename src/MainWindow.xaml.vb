@@ -82,7 +82,7 @@ Partial Public Class Main
                 ' Arrays here start at 0, so num - 1 equals isiFile. Names are numbered from 1
                 ' ("MainTop_1"), while Tag keeps the 0-based index that matches tab, fd and fdr.
                 num = num + 1
-                tab(num - 1) = New MainTab
+                tab(num - 1) = New Pan
                 fd(num - 1) = New TabDoc
                 fdr(num - 1) = New TabDocReader
                 With tab(num - 1)

@@ -22,7 +22,7 @@ Public Class Security
         Dim IV As Byte() = {&H12, &H34, &H56, &H78, &H90, &HAB, &HCD, &HEF}
 
         Try
-            byKey = System.Text.Encoding.UTF8.GetBytes(Left(strEncrKey, 8))
+            byKey = System.Text.Encoding.UTF8.GetBytes(Strings.Left(strEncrKey, 8))
 
             Dim des As New DESCryptoServiceProvider()
             Dim inputByteArray() As Byte = Encoding.UTF8.GetBytes(strText)
@@ -43,7 +43,7 @@ Public Class Security
         Dim inputByteArray(strText.Length) As Byte
 
         Try
-            byKey = System.Text.Encoding.UTF8.GetBytes(Left(sDecrKey, 8))
+            byKey = System.Text.Encoding.UTF8.GetBytes(Strings.Left(sDecrKey, 8))
 
             Dim des As New DESCryptoServiceProvider()
             inputByteArray = Convert.FromBase64String(strText)

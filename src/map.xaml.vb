@@ -144,8 +144,8 @@ Partial Public Class Map
         Dim files As FileInfo() = dir.GetFiles()
         For Each fi As FileInfo In files
             ' This comparison is case-sensitive, so ".JPM" is skipped.
-            If Microsoft.VisualBasic.Right(fi.ToString(), 4) = ".jpm" Then
-                Dim FileName As String = pathT & "\" & fi.ToString
+            If Microsoft.VisualBasic.Right(fi.Name, 4) = ".jpm" Then
+                Dim FileName As String = pathT & "\" & fi.Name
                 EncryptFile.unlock(FileName)
                 If (Not (IsValidImage(FileName))) Then
                     ' The random suffix makes clashes between several bad files unlikely.

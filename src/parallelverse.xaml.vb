@@ -106,10 +106,10 @@ Dim MaxChapter As Byte
         For Each file In files
             ' This compares the last lenght characters exactly, case included. With 4 and ".bem",
             ' a file ending ".BEM" is skipped.
-            If Right(file.ToString(), lenght) = extension Then
+            If Right(file.Name, lenght) = extension Then
                 '.........embeding file................
-                EncryptFile.unlock(strPath & file.ToString())
-                sqlprovider = "PROVIDER=Microsoft.Jet.OLEDB.4.0;DATA SOURCE=" & strPath & file.ToString()
+                EncryptFile.unlock(strPath & file.Name)
+                sqlprovider = "PROVIDER=Microsoft.Jet.OLEDB.4.0;DATA SOURCE=" & strPath & file.Name
                 ' ....reading file........
                 cnn.Open(sqlprovider, "", "", ConnectOptionEnum.adConnectUnspecified)
                 strSQL = "SELECT * FROM info"
@@ -121,7 +121,7 @@ Dim MaxChapter As Byte
                 Next
                 rs.Close()
                 cnn.Close()
-                EncryptFile.unlock(strPath & file.ToString())
+                EncryptFile.unlock(strPath & file.Name)
                 ' ....end reading file........
             End If
         Next
@@ -231,6 +231,40 @@ Dim MaxChapter As Byte
             End If
             EncryptFile.unlock(AppDomain.CurrentDomain.BaseDirectory & "brariren\" & CheckFolderandFile.folderpath(0) & "\" & CheckFolderandFile.biblefilename(Translatenumber - 1).FileName)
         End Try
+    End Sub
+    ''' <summary>
+    ''' Shows the verses Verse1 to Verse2 (Verse1 alone while Verse2 is empty or smaller) of the
+    ''' chosen book and chapter, read from the translation chosen in the list.
+    ''' </summary>
+    Private Sub filldata()
+        filldata(Translatelist, Bookmarktext, Chapter, Verse1, Verse2, VerseText)
+    End Sub
+    Friend Shared Sub filldata(translate As ComboBox, book As ComboBox, chapter As TextBox, verse1 As TextBox, verse2 As TextBox, text As System.Windows.Documents.FlowDocument)
+        Dim file As String = AppDomain.CurrentDomain.BaseDirectory & "brariren\" & CheckFolderandFile.folderpath(0) & "\" & CheckFolderandFile.biblefilename(translate.SelectedIndex).FileName
+        Dim booknumber As Byte = BibleChapterandVerseInfo.selectbooknumber_FA(Trim(book.Text))
+        If booknumber = 0 Then booknumber = 1
+        text.Blocks.Clear()
+        EncryptFile.unlock(file)
+        Try
+            Dim cnn As New Connection()
+            Dim cmd As New Command
+            Dim rs As New Recordset
+            cnn.Open("PROVIDER=Microsoft.Jet.OLEDB.4.0;DATA SOURCE=" & file)
+            cmd.ActiveConnection = cnn
+            cmd.CommandText = " SELECT *  FROM  Bible where ( Book = ? ) and ( Chapter = ? ) and ( Verse between ? and ? ) order by Verse "
+            For Each value As Integer In {booknumber, Val(chapter.Text), Val(verse1.Text), Math.Max(Val(verse1.Text), Val(verse2.Text))}
+                cmd.Parameters.Append(cmd.CreateParameter("", DataTypeEnum.adInteger, ParameterDirectionEnum.adParamInput, 4, value))
+            Next
+            rs.Open(cmd, , CursorTypeEnum.adOpenKeyset, LockTypeEnum.adLockOptimistic)
+            For i = 1 To rs.RecordCount
+                text.Blocks.Add(New System.Windows.Documents.Paragraph(New System.Windows.Documents.Run(rs.Fields("Verse").Value & " - " & rs.Fields("Scripture").Value)))
+                rs.MoveNext()
+            Next
+            rs.Close()
+            cnn.Close()
+        Catch ex As Exception
+        End Try
+        EncryptFile.unlock(file)
     End Sub
     Private Sub Clear_Click(ByVal sender As System.Object, ByVal e As System.Windows.RoutedEventArgs) Handles Clear.Click
         On Error Resume Next

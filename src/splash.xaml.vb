@@ -2,9 +2,8 @@ Imports System.Security.Permissions
 Imports System.Windows.Threading
 Imports System.Threading
 Imports System.Runtime.Remoting.Messaging
-Imports telerik = Telerik.Windows.Controls
 Imports WPF = System.Windows
-Partial Public Class a
+Partial Public Class Splash
 
     Sub New()
 

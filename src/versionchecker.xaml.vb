@@ -2,7 +2,6 @@ Imports System.Security.Permissions
 Imports System.Windows.Threading
 Imports System.Threading
 Imports System.Runtime.Remoting.Messaging
-Imports telerik = Telerik.Windows.Controls
 Imports System.Net.Sockets
 Imports System.Text
 Imports System.Data.SqlClient

@@ -70,11 +70,10 @@ Namespace My
             End Get
         End Property
         ''' <summary>
-        ''' MyGroupCollection names the Window base type and the create and dispose methods by
-        ''' string. Create__Instance__ and Dispose__Instance__ must keep the names given here.
+        ''' The window properties are written out below, so no MyGroupCollection attribute makes the
+        ''' compiler generate them a second time.
         ''' </summary>
-        <Global.System.ComponentModel.EditorBrowsableAttribute(Global.System.ComponentModel.EditorBrowsableState.Never), _
-         Global.Microsoft.VisualBasic.MyGroupCollection("System.Windows.Window", "Create__Instance__", "Dispose__Instance__", "My.MyWpfExtenstionModule.Windows")> _
+        <Global.System.ComponentModel.EditorBrowsableAttribute(Global.System.ComponentModel.EditorBrowsableState.Never)> _
         Friend NotInheritable Class MyWindows
             ''' <summary>
             ''' These backing fields are Public, so code can read or assign them directly and bypass
