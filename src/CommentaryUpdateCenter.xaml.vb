@@ -253,8 +253,8 @@ Partial Public Class CommentaryUpdateCenter
                         Continue For
                     End If
 
-                    If My.Computer.FileSystem.FileExists(AppDomain.CurrentDomain.BaseDirectory & "brariren\commentary\" & strItem & ".cem") Then
-                        My.Computer.FileSystem.DeleteFile(AppDomain.CurrentDomain.BaseDirectory & "brariren\commentary\" & strItem & ".cem")
+                    If My.Computer.FileSystem.FileExists(AppDomain.CurrentDomain.BaseDirectory & "brariren\Commentary\" & strItem & ".cem") Then
+                        My.Computer.FileSystem.DeleteFile(AppDomain.CurrentDomain.BaseDirectory & "brariren\Commentary\" & strItem & ".cem")
                     End If
                     DownloadBar.Value = 0
                     remotePort = 21
@@ -284,7 +284,7 @@ Partial Public Class CommentaryUpdateCenter
             client.Connect(remoteHost, remoteUser, remotePass)
             client.ChangeDir(remotePathMap)
 
-            client.OpenDownload("brariren\commentary\", strItem & ".cem", True)
+            client.OpenDownload("brariren\Commentary\", strItem & ".cem", True)
             While (client.DoDownload > 0)
                 perc = CInt(client.BytesTotal * 100 / client.FileSize)
                 Me.Dispatcher.Invoke(New DownloadFilesDelegate(AddressOf FILLDownloadbar), CInt(client.BytesTotal * 100 / client.FileSize))
