@@ -342,6 +342,7 @@ End Module
 
             ' The text always comes from the first listed Bible file, so fillfolderpath must have
             ' run first.
+            unlock(AppDomain.CurrentDomain.BaseDirectory + "brariren\" + folderpath(0) + "\" + biblefilename(0).FileName)
             constring = "PROVIDER=Microsoft.Jet.OLEDB.4.0;DATA SOURCE=" + AppDomain.CurrentDomain.BaseDirectory + "brariren\" + folderpath(0) + "\" + biblefilename(0).FileName
 
             con.Open(constring)
@@ -355,6 +356,7 @@ End Module
             Next
             rs.Close()
             con.Close()
+            unlock(AppDomain.CurrentDomain.BaseDirectory + "brariren\" + folderpath(0) + "\" + biblefilename(0).FileName)
             Return strvaysha
 
         End Function
