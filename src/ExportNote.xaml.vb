@@ -35,10 +35,10 @@ Partial Public Class ExportNote
         Dim sqlstatment As String = String.Empty
         Dim constringConection As String = String.Empty
 
-        EncryptFile.unlock(System.AppDomain.CurrentDomain.BaseDirectory & "brariren\Data\Note.dat")
+        EncryptFile.unlock(System.AppDomain.CurrentDomain.BaseDirectory & "brariren\data\Note.dat")
 
 
-        constringConection = "PROVIDER=Microsoft.Jet.OLEDB.4.0;DATA SOURCE=" & System.AppDomain.CurrentDomain.BaseDirectory & "brariren\Data\Note.dat"
+        constringConection = "PROVIDER=Microsoft.Jet.OLEDB.4.0;DATA SOURCE=" & System.AppDomain.CurrentDomain.BaseDirectory & "brariren\data\Note.dat"
         cnconections.Open(constringConection)
         sqlstatment = " SELECT DISTINCT Book  FROM  Bible"
         ' Cursor type 1 (keyset) makes RecordCount exact; a forward-only cursor would report -1
@@ -61,7 +61,7 @@ Partial Public Class ExportNote
         cnconections.Close()
         ' The same unlock call made before opening the connection is made again after closing it;
         ' every method that opens Note.dat here keeps that pairing.
-        EncryptFile.unlock(System.AppDomain.CurrentDomain.BaseDirectory & "brariren\Data\Note.dat")
+        EncryptFile.unlock(System.AppDomain.CurrentDomain.BaseDirectory & "brariren\data\Note.dat")
 
 
     End Sub
@@ -102,7 +102,7 @@ Partial Public Class ExportNote
 
                 If CheckBoxNote.IsChecked = True Then
                     'copy note.mdb to into selected path
-                    My.Computer.FileSystem.CopyFile(System.AppDomain.CurrentDomain.BaseDirectory & "brariren\Data\Note.dat", browse & "note.exp", True)
+                    My.Computer.FileSystem.CopyFile(System.AppDomain.CurrentDomain.BaseDirectory & "brariren\data\Note.dat", browse & "note.exp", True)
                     'decrypt path of note that copy to selected path
                     EncryptFile.unlock(browse & "note.exp")
                     'add name of note author in exported note
@@ -111,7 +111,7 @@ Partial Public Class ExportNote
                     EncryptFile.unlock(browse & "note.exp")
                 Else
                     'copy note.mdb to into selected path
-                    My.Computer.FileSystem.CopyFile(System.AppDomain.CurrentDomain.BaseDirectory & "brariren\Data\Note.dat", browse & "note.exp", True)
+                    My.Computer.FileSystem.CopyFile(System.AppDomain.CurrentDomain.BaseDirectory & "brariren\data\Note.dat", browse & "note.exp", True)
                     'decrypt path of note that copy to selected path
                     EncryptFile.unlock(browse & "note.exp")
                     'delete all records in exported note
@@ -165,10 +165,10 @@ Partial Public Class ExportNote
         Dim constringConection As String = String.Empty
 
 
-        EncryptFile.unlock(System.AppDomain.CurrentDomain.BaseDirectory & "brariren\Data\Note.dat")
+        EncryptFile.unlock(System.AppDomain.CurrentDomain.BaseDirectory & "brariren\data\Note.dat")
 
 
-        constringConection = "PROVIDER=Microsoft.Jet.OLEDB.4.0;DATA SOURCE=" & System.AppDomain.CurrentDomain.BaseDirectory & "brariren\Data\Note.dat"
+        constringConection = "PROVIDER=Microsoft.Jet.OLEDB.4.0;DATA SOURCE=" & System.AppDomain.CurrentDomain.BaseDirectory & "brariren\data\Note.dat"
         cnconections.Open(constringConection)
 
         constringConection = "PROVIDER=Microsoft.Jet.OLEDB.4.0;DATA SOURCE=" & path
@@ -215,7 +215,7 @@ Partial Public Class ExportNote
 
         cnconections.Close()
         cnconlocall.Close()
-        EncryptFile.unlock(System.AppDomain.CurrentDomain.BaseDirectory & "brariren\Data\Note.dat")
+        EncryptFile.unlock(System.AppDomain.CurrentDomain.BaseDirectory & "brariren\data\Note.dat")
 
     End Sub
 

@@ -69,8 +69,8 @@ Public Class ImportNote
         Dim strSQL As String = String.Empty
         myconnection = String.Empty
         'Note
-        EncryptFile.unlock(System.AppDomain.CurrentDomain.BaseDirectory & "brariren\Data\Note.dat")
-        myconnection = "PROVIDER=Microsoft.Jet.OLEDB.4.0;DATA SOURCE=" & System.AppDomain.CurrentDomain.BaseDirectory & "brariren\Data\Note.dat"
+        EncryptFile.unlock(System.AppDomain.CurrentDomain.BaseDirectory & "brariren\data\Note.dat")
+        myconnection = "PROVIDER=Microsoft.Jet.OLEDB.4.0;DATA SOURCE=" & System.AppDomain.CurrentDomain.BaseDirectory & "brariren\data\Note.dat"
         ' myconSource is the local Note.dat, which receives rows; myconDest is the chosen import
         ' file, which is read.
         myconSource.Open(myconnection)
@@ -129,7 +129,7 @@ Public Class ImportNote
         myconDest.Close()
 
 
-        EncryptFile.unlock(System.AppDomain.CurrentDomain.BaseDirectory & "brariren\Data\Note.dat")
+        EncryptFile.unlock(System.AppDomain.CurrentDomain.BaseDirectory & "brariren\data\Note.dat")
 
     End Sub
 End Class

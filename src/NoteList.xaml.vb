@@ -25,8 +25,8 @@ Public Class NoteList
         ' EncryptFile.unlock is called once before the connection opens and again after it closes;
         ' every path in this class that opens Note.dat, including each Catch block, makes both
         ' calls.
-        EncryptFile.unlock(AppDomain.CurrentDomain.BaseDirectory + "brariren\Data\Note.dat")
-        myopen = "PROVIDER=Microsoft.Jet.OLEDB.4.0;DATA SOURCE=" & AppDomain.CurrentDomain.BaseDirectory & "brariren\Data\Note.dat"
+        EncryptFile.unlock(AppDomain.CurrentDomain.BaseDirectory + "brariren\data\Note.dat")
+        myopen = "PROVIDER=Microsoft.Jet.OLEDB.4.0;DATA SOURCE=" & AppDomain.CurrentDomain.BaseDirectory & "brariren\data\Note.dat"
         Connection.Open(myopen)
         SqlExportReadFiled = " SELECT DISTINCT Book  FROM  Bible"
         ReadFieldValue.Open(SqlExportReadFiled, Connection, ADODB.CursorTypeEnum.adOpenKeyset, ADODB.LockTypeEnum.adLockOptimistic)
@@ -40,7 +40,7 @@ Public Class NoteList
         Next
         ReadFieldValue.Close()
         Connection.Close()
-        EncryptFile.unlock(AppDomain.CurrentDomain.BaseDirectory + "brariren\Data\Note.dat")
+        EncryptFile.unlock(AppDomain.CurrentDomain.BaseDirectory + "brariren\data\Note.dat")
     End Sub
     Private Sub NoteBook_SelectionChanged(sender As System.Object, e As Controls.SelectionChangedEventArgs) Handles NoteBook.SelectionChanged
         AddNoteChapter(BibleChapterandVerseInfo.selectbooknumber_FA(NoteBook.SelectedItem))
@@ -59,8 +59,8 @@ Public Class NoteList
             Dim myopen As String
             tempsql = String.Empty
             myopen = String.Empty
-            EncryptFile.unlock(AppDomain.CurrentDomain.BaseDirectory + "brariren\Data\Note.dat")
-            myopen = "PROVIDER=Microsoft.Jet.OLEDB.4.0;DATA SOURCE=" & AppDomain.CurrentDomain.BaseDirectory & "brariren\Data\Note.dat"
+            EncryptFile.unlock(AppDomain.CurrentDomain.BaseDirectory + "brariren\data\Note.dat")
+            myopen = "PROVIDER=Microsoft.Jet.OLEDB.4.0;DATA SOURCE=" & AppDomain.CurrentDomain.BaseDirectory & "brariren\data\Note.dat"
             Connection.Open(myopen)
             tempsql = " SELECT * FROM  Bible where ( Book = " & b & ")"
             rs.Open(tempsql, Connection, ADODB.CursorTypeEnum.adOpenKeyset, ADODB.LockTypeEnum.adLockOptimistic)
@@ -71,9 +71,9 @@ Public Class NoteList
             Next
             rs.Close()
             Connection.Close()
-            EncryptFile.unlock(AppDomain.CurrentDomain.BaseDirectory + "brariren\Data\Note.dat")
+            EncryptFile.unlock(AppDomain.CurrentDomain.BaseDirectory + "brariren\data\Note.dat")
         Catch ex As Exception
-            EncryptFile.unlock(AppDomain.CurrentDomain.BaseDirectory + "brariren\Data\Note.dat")
+            EncryptFile.unlock(AppDomain.CurrentDomain.BaseDirectory + "brariren\data\Note.dat")
         End Try
 
 
@@ -90,8 +90,8 @@ Public Class NoteList
             Dim myopen As String
             tempsql = String.Empty
             myopen = String.Empty
-            EncryptFile.unlock(AppDomain.CurrentDomain.BaseDirectory + "brariren\Data\Note.dat")
-            myopen = "PROVIDER=Microsoft.Jet.OLEDB.4.0;DATA SOURCE=" & AppDomain.CurrentDomain.BaseDirectory & "brariren\Data\Note.dat"
+            EncryptFile.unlock(AppDomain.CurrentDomain.BaseDirectory + "brariren\data\Note.dat")
+            myopen = "PROVIDER=Microsoft.Jet.OLEDB.4.0;DATA SOURCE=" & AppDomain.CurrentDomain.BaseDirectory & "brariren\data\Note.dat"
             Connection.Open(myopen)
             tempsql = " SELECT * FROM  Bible where ( Book =" & BibleChapterandVerseInfo.selectbooknumber_FA(NoteBook.SelectedItem) & ")" & " And " & "( Chapter =" & NoteChapter.SelectedItem & " ) "
             rs.Open(tempsql, Connection, ADODB.CursorTypeEnum.adOpenKeyset, ADODB.LockTypeEnum.adLockOptimistic)
@@ -102,9 +102,9 @@ Public Class NoteList
             Next
             rs.Close()
             Connection.Close()
-            EncryptFile.unlock(AppDomain.CurrentDomain.BaseDirectory + "brariren\Data\Note.dat")
+            EncryptFile.unlock(AppDomain.CurrentDomain.BaseDirectory + "brariren\data\Note.dat")
         Catch ex As Exception
-            EncryptFile.unlock(AppDomain.CurrentDomain.BaseDirectory + "brariren\Data\Note.dat")
+            EncryptFile.unlock(AppDomain.CurrentDomain.BaseDirectory + "brariren\data\Note.dat")
         End Try
     End Sub
     ''' <summary>
@@ -119,8 +119,8 @@ Public Class NoteList
             Dim myopen As String
             tempsql = String.Empty
             myopen = String.Empty
-            EncryptFile.unlock(AppDomain.CurrentDomain.BaseDirectory + "brariren\Data\Note.dat")
-            myopen = "PROVIDER=Microsoft.Jet.OLEDB.4.0;DATA SOURCE=" & AppDomain.CurrentDomain.BaseDirectory & "brariren\Data\Note.dat"
+            EncryptFile.unlock(AppDomain.CurrentDomain.BaseDirectory + "brariren\data\Note.dat")
+            myopen = "PROVIDER=Microsoft.Jet.OLEDB.4.0;DATA SOURCE=" & AppDomain.CurrentDomain.BaseDirectory & "brariren\data\Note.dat"
             Connection.Open(myopen)
             tempsql = " Delete * FROM  Bible where ( Book =" & BibleChapterandVerseInfo.selectbooknumber_FA(NoteBook.SelectedItem) & ")" & " And " & "( Chapter =" & NoteChapter.SelectedItem & " ) "
             ' A Delete returns no rows and leaves rs closed, so rs can be opened again below.
@@ -132,17 +132,17 @@ Public Class NoteList
             If (rs.RecordCount = 0) Then
                 rs.Close()
                 Connection.Close()
-                EncryptFile.unlock(AppDomain.CurrentDomain.BaseDirectory + "brariren\Data\Note.dat")
+                EncryptFile.unlock(AppDomain.CurrentDomain.BaseDirectory + "brariren\data\Note.dat")
                 ReadExportNote()
                 Exit Sub
             End If
             rs.Close()
             Connection.Close()
-            EncryptFile.unlock(AppDomain.CurrentDomain.BaseDirectory + "brariren\Data\Note.dat")
+            EncryptFile.unlock(AppDomain.CurrentDomain.BaseDirectory + "brariren\data\Note.dat")
             AddNoteChapter(lastbook)
 
         Catch ex As Exception
-            EncryptFile.unlock(AppDomain.CurrentDomain.BaseDirectory + "brariren\Data\Note.dat")
+            EncryptFile.unlock(AppDomain.CurrentDomain.BaseDirectory + "brariren\data\Note.dat")
         End Try
     End Sub
 
