@@ -62,6 +62,9 @@ Partial Public Class Main
         End With
         ' txtNote is Shared and must already exist, because there is no Try here.
         EditorPan.Content = txtNote
+        ' The pane is a tab whose content sits in its group, so the box's LostFocus does not pass
+        ' through the pane: the note is saved from the box itself.
+        AddHandler txtNote.LostFocus, AddressOf EditorPan_LostFocus
     End Sub
     Private Sub AddBibleTabHeader()
         Try
