@@ -5,4 +5,6 @@ cd "$(dirname "$0")"
 dotnet build Tests.vbproj -nologo -v q -clp:ErrorsOnly
 runner="$(dotnet nuget locals global-packages -l | sed 's/^global-packages: //')/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe"
 cd bin/Debug/net48
-MONO_IOMAP=all mono "$runner" Tests.dll -noappdomain
+# Run from a copy beside the tests: with -noappdomain, BaseDirectory is the runner's own folder.
+cp "$runner" "$(dirname "$runner")"/xunit.runner.*.dll .
+MONO_IOMAP=all mono xunit.console.exe Tests.dll -noappdomain
