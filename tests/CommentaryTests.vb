@@ -1,10 +1,6 @@
 Imports System.IO
 Imports Xunit
 
-' The tests of the program's modules share its module-level state (folderpath, biblefilename,
-' the current place), so they must not run at the same time.
-<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
-
 ''' <summary>
 ''' Commentaries found on disk, the cross-reference query of the related-verses pane, and the
 ''' cross-reference import (crfConvert, bindCRF).

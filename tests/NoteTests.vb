@@ -6,7 +6,6 @@ Imports Xunit
 ''' Chapter notes (Note.vb) on the shipped data\Note.dat and markups (markup.vb) on a markup.dat
 ''' made here, both in the test output folder; each file is put back as it was found.
 ''' </summary>
-<Collection("brariren data")>
 Public Class NoteTests
     Private ReadOnly data As String = AppDomain.CurrentDomain.BaseDirectory & "brariren" & Path.DirectorySeparatorChar & "data" & Path.DirectorySeparatorChar
 

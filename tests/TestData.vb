@@ -1,4 +1,9 @@
 Imports System.IO
+Imports Xunit
+
+' The tests of the program's modules share its module-level state (folderpath, biblefilename,
+' the current place) and its data files, so they must not run at the same time.
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
 
 ''' <summary>
 ''' Makes the small data files that the tests read: an SQLite file through the ADODB stand-in,
