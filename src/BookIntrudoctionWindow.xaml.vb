@@ -39,7 +39,7 @@ Partial Public Class BookIntrudoctionWindow
             Dim SQLStr As String = String.Empty
             Dim CNstr As String = String.Empty
 
-            Dim dataFile As String = AppDomain.CurrentDomain.BaseDirectory + "brariren\Data\Persian-BibleBookintroduction.dat"
+            Dim dataFile As String = AppDomain.CurrentDomain.BaseDirectory + "brariren\data\Persian-BibleBookintroduction.dat"
             EncryptFile.unlock(dataFile)
             CNstr = "PROVIDER=Microsoft.Jet.OLEDB.4.0;DATA SOURCE=" + dataFile
             cn.Open(CNstr)
@@ -87,7 +87,7 @@ Partial Public Class BookIntrudoctionWindow
 
         Catch ex As Exception
             ' Errors are swallowed without any message.
-            Dim dataFile As String = AppDomain.CurrentDomain.BaseDirectory + "brariren\Data\Persian-BibleBookintroduction.dat"
+            Dim dataFile As String = AppDomain.CurrentDomain.BaseDirectory + "brariren\data\Persian-BibleBookintroduction.dat"
             EncryptFile.unlock(dataFile)
         End Try
 
