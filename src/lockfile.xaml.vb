@@ -21,6 +21,7 @@ Public Class Lockfile
     End Sub
     Private Sub BIbleLock_Click(sender As Object, e As RoutedEventArgs) Handles BIbleLock.Click
 
+        EncryptFile.BrarirenLockfile(System.AppDomain.CurrentDomain.BaseDirectory & "brariren\" & CheckFolderandFile.folderpath(0) & "\", 4, ".bem")
         EncryptFile.BrarirenLockfile(System.AppDomain.CurrentDomain.BaseDirectory & "brariren\" & CheckFolderandFile.folderpath(0) & "\", 4, ".idx")
         MsgBox("Bible Encrypting finished")
     End Sub
@@ -65,6 +66,7 @@ Public Class Lockfile
     End Sub
 
     Private Sub LockMap_Click(sender As Object, e As RoutedEventArgs) Handles LockMap.Click
+        EncryptFile.BrarirenLockfile(System.AppDomain.CurrentDomain.BaseDirectory & "brariren\" & CheckFolderandFile.folderpath(3) & "\", 4, ".jpm")
         EncryptFile.BrarirenLockfile(System.AppDomain.CurrentDomain.BaseDirectory & "brariren\" & CheckFolderandFile.folderpath(3) & "\", 4, ".idx")
         MsgBox("Map Encrypting finished")
     End Sub
