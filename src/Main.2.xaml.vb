@@ -142,10 +142,10 @@ Partial Public Class Main
                 hprun2.Foreground = System.Windows.Media.Brushes.Red
                 Dim hyperl2 As New System.Windows.Documents.Hyperlink(hprun2)
                 hyperl2.Foreground = System.Windows.Media.Brushes.Red
-                ' Spaces and hyphens are removed because a Name must be a valid identifier. A
-                ' Verse2 of "5 - 6", for example, becomes "V56".
+                ' A Name must be a valid identifier, so the link is named after the first verse of
+                ' the range: a Verse2 of "5 - 6", for example, becomes "V5".
                 Dim hyperstring = Replace(myrst.Fields("Verse2").Value.ToString, " ", "")
-                hyperstring = Replace(hyperstring, "-", "")
+                hyperstring = Split(hyperstring, "-")(0)
                 hyperl2.Name = Trim("V" & Trim(hyperstring))
                 para.Inlines.Add(hyperl2)
                 AddHandler hyperl2.Click, AddressOf Addreference

@@ -341,7 +341,7 @@ Public Class TabDocReader
         Dim Lnk As New Hyperlink(R2)
         Lnk.Foreground = Brushes.Red
         Dim verse2trim1 As String = Replace$(rs.Fields("Verse2").Value.ToString, " ", "")
-        verse2trim1 = Replace$(rs.Fields("Verse2").Value.ToString, "-", "")
+        verse2trim1 = Split(verse2trim1, "-")(0)
         Lnk.Name = Trim("V" & Trim(verse2trim1))
         paraScripture.Inlines.Add(Lnk)
         AddHandler Lnk.Click, AddressOf Addreference
