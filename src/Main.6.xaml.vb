@@ -182,7 +182,6 @@ Partial Public Class Main
                 For i3 = 1 To rs.RecordCount
 
                     table.RowGroups(0).Rows.Add(New TableRow())
-                    table.Columns.Add(New TableColumn())
 
                     Dim myHyperlink0 As Hyperlink
                     Dim myRun0 As Run
@@ -219,14 +218,14 @@ Partial Public Class Main
                 ' has in that row.
                 For r1 = 1 To rs1.RecordCount
 
-                    table.RowGroups(0).Rows.Add(New TableRow())
+                    If table.RowGroups(0).Rows.Count <= r1 Then table.RowGroups(0).Rows.Add(New TableRow())
 
 
-                    ' When this translation has more records than the first one, row r has no cell
-                    ' in column 0. A blank cell is added first so the text still lands in column
+                    ' A row is added only where the translations to the left had none, and a column
+                    ' left without a cell in this row gets a blank one, so the text lands in column
                     ' 1. Example: with 30 verses in the first translation and 31 here, row 31 gets
                     ' a blank cell and then verse 31.
-                    If r1 > rs.RecordCount Then table.RowGroups(0).Rows(r1).Cells.Add(New TableCell())
+                    Do While table.RowGroups(0).Rows(r1).Cells.Count < 1 : table.RowGroups(0).Rows(r1).Cells.Add(New TableCell()) : Loop
                     ' The verse number, Verse2 and the text form a single run here, so numbers in
                     ' this column are not links.
                     table.RowGroups(0).Rows(r1).Cells.Add(New TableCell(New Paragraph(New Run(Str(rs1.Fields.Item("VERSE").Value) + rs1.Fields.Item("VERSE2").Value + "   " + PersianChar.ChangeWord(rs1.Fields.Item("Scripture").Value)))))
@@ -311,7 +310,6 @@ Partial Public Class Main
                 For i4 = 1 To rs.RecordCount
 
                     table.RowGroups(0).Rows.Add(New TableRow())
-                    table.Columns.Add(New TableColumn())
 
                     Dim myHyperlink0 As Hyperlink
                     Dim myRun0 As Run
@@ -338,10 +336,10 @@ Partial Public Class Main
                 Next
                 For r1 = 1 To rs1.RecordCount
 
-                    table.RowGroups(0).Rows.Add(New TableRow())
+                    If table.RowGroups(0).Rows.Count <= r1 Then table.RowGroups(0).Rows.Add(New TableRow())
 
 
-                    If r1 > rs.RecordCount Then table.RowGroups(0).Rows(r1).Cells.Add(New TableCell())
+                    Do While table.RowGroups(0).Rows(r1).Cells.Count < 1 : table.RowGroups(0).Rows(r1).Cells.Add(New TableCell()) : Loop
 
                     table.RowGroups(0).Rows(r1).Cells.Add(New TableCell(New Paragraph(New Run(Str(rs1.Fields.Item("VERSE").Value) + rs1.Fields.Item("VERSE2").Value + "   " + PersianChar.ChangeWord(rs1.Fields.Item("Scripture").Value)))))
                     If r1 Mod 2 = 0 Then table.RowGroups(0).Rows(r1).Background = System.Windows.Media.Brushes.LightBlue
@@ -356,12 +354,12 @@ Partial Public Class Main
                 Next
 
 
-                ' For the third column a blank cell is added when this translation has more
-                ' records than the second one, the column just to its left.
+                ' For the third column blank cells fill the columns to its left that have no cell
+                ' in this row.
                 For r2 = 1 To rs2.RecordCount
 
-                    table.RowGroups(0).Rows.Add(New TableRow())
-                    If r2 > rs1.RecordCount Then table.RowGroups(0).Rows(r2).Cells.Add(New TableCell())
+                    If table.RowGroups(0).Rows.Count <= r2 Then table.RowGroups(0).Rows.Add(New TableRow())
+                    Do While table.RowGroups(0).Rows(r2).Cells.Count < 2 : table.RowGroups(0).Rows(r2).Cells.Add(New TableCell()) : Loop
                     table.RowGroups(0).Rows(r2).Cells.Add(New TableCell(New Paragraph(New Run(Str(rs2.Fields.Item("VERSE").Value) + rs2.Fields.Item("VERSE2").Value + "   " + PersianChar.ChangeWord(rs2.Fields.Item("Scripture").Value)))))
                     If r2 Mod 2 = 0 Then table.RowGroups(0).Rows(r2).Background = System.Windows.Media.Brushes.LightBlue
                     If CheckFolderandFile.biblefilename(Parallel3.SelectedIndex - 1).lan = "r" Then
@@ -448,7 +446,6 @@ Partial Public Class Main
                 For i5 = 1 To rs.RecordCount
 
                     table.RowGroups(0).Rows.Add(New TableRow())
-                    table.Columns.Add(New TableColumn())
 
                     Dim myHyperlink0 As Hyperlink
                     Dim myRun0 As Run
@@ -478,9 +475,9 @@ Partial Public Class Main
                 Next
                 For r1 = 1 To rs1.RecordCount
 
-                    table.RowGroups(0).Rows.Add(New TableRow())
+                    If table.RowGroups(0).Rows.Count <= r1 Then table.RowGroups(0).Rows.Add(New TableRow())
 
-                    If r1 > rs.RecordCount Then table.RowGroups(0).Rows(r1).Cells.Add(New TableCell())
+                    Do While table.RowGroups(0).Rows(r1).Cells.Count < 1 : table.RowGroups(0).Rows(r1).Cells.Add(New TableCell()) : Loop
                     table.RowGroups(0).Rows(r1).Cells.Add(New TableCell(New Paragraph(New Run(Str(rs1.Fields.Item("VERSE").Value) + rs1.Fields.Item("VERSE2").Value + "   " + PersianChar.ChangeWord(rs1.Fields.Item("Scripture").Value)))))
 
                     If r1 Mod 2 = 0 Then table.RowGroups(0).Rows(r1).Background = System.Windows.Media.Brushes.LightBlue
@@ -497,8 +494,8 @@ Partial Public Class Main
 
                 For r2 = 1 To rs2.RecordCount
 
-                    table.RowGroups(0).Rows.Add(New TableRow())
-                    If r2 > rs1.RecordCount Then table.RowGroups(0).Rows(r2).Cells.Add(New TableCell())
+                    If table.RowGroups(0).Rows.Count <= r2 Then table.RowGroups(0).Rows.Add(New TableRow())
+                    Do While table.RowGroups(0).Rows(r2).Cells.Count < 2 : table.RowGroups(0).Rows(r2).Cells.Add(New TableCell()) : Loop
                     table.RowGroups(0).Rows(r2).Cells.Add(New TableCell(New Paragraph(New Run(Str(rs2.Fields.Item("VERSE").Value) + rs2.Fields.Item("VERSE2").Value + "   " + PersianChar.ChangeWord(rs2.Fields.Item("Scripture").Value)))))
 
                     If r2 Mod 2 = 0 Then table.RowGroups(0).Rows(r2).Background = System.Windows.Media.Brushes.LightBlue
@@ -512,13 +509,11 @@ Partial Public Class Main
                 Next
 
 
-                ' The fourth column adds its blank cell based on the record count of the third
-                ' translation.
+                ' The fourth column likewise fills the columns to its left with blank cells.
                 For r3 = 1 To rs3.RecordCount
 
-                    If r3 > rs2.RecordCount Then table.RowGroups(0).Rows(r3).Cells.Add(New TableCell())
-
-                    table.RowGroups(0).Rows.Add(New TableRow())
+                    If table.RowGroups(0).Rows.Count <= r3 Then table.RowGroups(0).Rows.Add(New TableRow())
+                    Do While table.RowGroups(0).Rows(r3).Cells.Count < 3 : table.RowGroups(0).Rows(r3).Cells.Add(New TableCell()) : Loop
                     table.RowGroups(0).Rows(r3).Cells.Add(New TableCell(New Paragraph(New Run(Str(rs3.Fields.Item("VERSE").Value) + rs3.Fields.Item("VERSE2").Value + "   " + PersianChar.ChangeWord(rs3.Fields.Item("Scripture").Value)))))
 
                     If r3 Mod 2 = 0 Then table.RowGroups(0).Rows(r3).Background = System.Windows.Media.Brushes.LightBlue
@@ -618,7 +613,6 @@ Partial Public Class Main
                 For i5 = 1 To rs.RecordCount
 
                     table.RowGroups(0).Rows.Add(New TableRow())
-                    table.Columns.Add(New TableColumn())
 
 
                     Dim myHyperlink0 As Hyperlink
@@ -650,10 +644,10 @@ Partial Public Class Main
                 Next
                 For r1 = 1 To rs1.RecordCount
 
-                    table.RowGroups(0).Rows.Add(New TableRow())
+                    If table.RowGroups(0).Rows.Count <= r1 Then table.RowGroups(0).Rows.Add(New TableRow())
 
 
-                    If r1 > rs.RecordCount Then table.RowGroups(0).Rows(r1).Cells.Add(New TableCell())
+                    Do While table.RowGroups(0).Rows(r1).Cells.Count < 1 : table.RowGroups(0).Rows(r1).Cells.Add(New TableCell()) : Loop
                     table.RowGroups(0).Rows(r1).Cells.Add(New TableCell(New Paragraph(New Run(Str(rs1.Fields.Item("VERSE").Value) + rs1.Fields.Item("VERSE2").Value + "   " + PersianChar.ChangeWord(rs1.Fields.Item("Scripture").Value)))))
                     If r1 Mod 2 = 0 Then table.RowGroups(0).Rows(r1).Background = System.Windows.Media.Brushes.LightBlue
 
@@ -671,9 +665,9 @@ Partial Public Class Main
 
                 For r2 = 1 To rs2.RecordCount
 
-                    table.RowGroups(0).Rows.Add(New TableRow())
+                    If table.RowGroups(0).Rows.Count <= r2 Then table.RowGroups(0).Rows.Add(New TableRow())
 
-                    If r2 > rs1.RecordCount Then table.RowGroups(0).Rows(r2).Cells.Add(New TableCell())
+                    Do While table.RowGroups(0).Rows(r2).Cells.Count < 2 : table.RowGroups(0).Rows(r2).Cells.Add(New TableCell()) : Loop
                     table.RowGroups(0).Rows(r2).Cells.Add(New TableCell(New Paragraph(New Run(Str(rs2.Fields.Item("VERSE").Value) + rs2.Fields.Item("VERSE2").Value + "   " + PersianChar.ChangeWord(rs2.Fields.Item("Scripture").Value)))))
 
                     If r2 Mod 2 = 0 Then table.RowGroups(0).Rows(r2).Background = System.Windows.Media.Brushes.LightBlue
@@ -687,8 +681,8 @@ Partial Public Class Main
                 Next
                 For r4 = 1 To rs3.RecordCount
 
-                    table.RowGroups(0).Rows.Add(New TableRow())
-                    If r4 > rs2.RecordCount Then table.RowGroups(0).Rows(r4).Cells.Add(New TableCell())
+                    If table.RowGroups(0).Rows.Count <= r4 Then table.RowGroups(0).Rows.Add(New TableRow())
+                    Do While table.RowGroups(0).Rows(r4).Cells.Count < 3 : table.RowGroups(0).Rows(r4).Cells.Add(New TableCell()) : Loop
 
                     table.RowGroups(0).Rows(r4).Cells.Add(New TableCell(New Paragraph(New Run(Str(rs3.Fields.Item("VERSE").Value) + rs3.Fields.Item("VERSE2").Value + "   " + PersianChar.ChangeWord(rs3.Fields.Item("Scripture").Value)))))
                     If r4 Mod 2 = 0 Then table.RowGroups(0).Rows(r4).Background = System.Windows.Media.Brushes.LightBlue
@@ -702,12 +696,12 @@ Partial Public Class Main
                 Next
 
 
-                ' The fifth column adds its blank cell based on the record count of the fourth
-                ' translation, and it sets direction on cell index 4.
+                ' The fifth column likewise fills the columns to its left with blank cells, and it
+                ' sets direction on cell index 4.
                 For r5 = 1 To rs4.RecordCount
 
-                    table.RowGroups(0).Rows.Add(New TableRow())
-                    If r5 > rs3.RecordCount Then table.RowGroups(0).Rows(r5).Cells.Add(New TableCell())
+                    If table.RowGroups(0).Rows.Count <= r5 Then table.RowGroups(0).Rows.Add(New TableRow())
+                    Do While table.RowGroups(0).Rows(r5).Cells.Count < 4 : table.RowGroups(0).Rows(r5).Cells.Add(New TableCell()) : Loop
                     table.RowGroups(0).Rows(r5).Cells.Add(New TableCell(New Paragraph(New Run(Str(rs4.Fields.Item("VERSE").Value) + rs4.Fields.Item("VERSE2").Value + "   " + PersianChar.ChangeWord(rs4.Fields.Item("Scripture").Value)))))
                     If r5 Mod 2 = 0 Then table.RowGroups(0).Rows(r5).Background = System.Windows.Media.Brushes.LightBlue
 
