@@ -132,6 +132,7 @@ Partial Public Class Main
         FastAccessChapter.Text = BibleChapterandVerseInfo.Bookchapter
         FastAccessVerse.Text = BibleChapterandVerseInfo.Versenumber
         FastAccessChapter.Focus()
+        parallelVerse()
     End Sub
     Public Sub parallelVerse()
         Dim index As Byte
@@ -280,6 +281,7 @@ Partial Public Class Main
 
         p4.Inlines.Add(hlink4)
         fdRef(0).Blocks.Add(p4)
+        parallelVerse()
 
     End Sub
 

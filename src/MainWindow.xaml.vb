@@ -252,7 +252,10 @@ Partial Public Class Main
                 Me.FontSize = 14
                 .Tag = 0
             End With
+            fdrRef(1).Document = fdRef(1)
+            rPan(1).Content = fdrRef(1)
             MainRadGroupPane3.AddItem(rPan(0), Telerik.Windows.Controls.Docking.DockPosition.Right)
+            MainRadGroupPane3.AddItem(rPan(1), Telerik.Windows.Controls.Docking.DockPosition.Right)
         Catch ex As Exception
         End Try
     End Sub

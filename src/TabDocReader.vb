@@ -332,6 +332,7 @@ Public Class TabDocReader
       ' case must stay.
       l2.Name = Trim("V" & Trim(rs.Fields("Verse").Value.ToString))
       AddHandler l2.Click, AddressOf Addreference
+      AddHandler l2.Click, AddressOf parallelVerse
       paraScripture.Inlines.Add(l2)
 
       If Len(rs.Fields("Verse2").Value.ToString) = 0 Then
@@ -345,6 +346,7 @@ Public Class TabDocReader
         Lnk.Name = Trim("V" & Trim(verse2trim1))
         paraScripture.Inlines.Add(Lnk)
         AddHandler Lnk.Click, AddressOf Addreference
+        AddHandler Lnk.Click, AddressOf parallelVerse
       End If
 
       ' Only translations with lan "r" pass through ChangeWord. Others are shown as stored.
@@ -695,6 +697,7 @@ Public Class TabDocReader
     RecentBook.SaveRecent()
 
     Addreferenceforfiesttime()
+    parallelVersefirsttime()
   End Sub
   ''' <summary>
   ''' Chapter link handler. "V7" selects chapter 7 and resets the verse to 1 before the tab is
@@ -711,6 +714,7 @@ Public Class TabDocReader
       If tabNumber = 0 Then tabNumber = 1
       AddVerse(fd(tabNumber - 1))
       Addreferenceforfiesttime()
+      parallelVersefirsttime()
       LoadMarkup(sender, tabNumber - 1, BibleChapterandVerseInfo.Booknumber, BibleChapterandVerseInfo.Bookchapter)
       fd(tabNumber - 1).Focus()
       ' At this point txtNote holds what AddVerse loaded for the new chapter. Empty text deletes
