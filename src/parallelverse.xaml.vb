@@ -376,6 +376,7 @@ Dim MaxChapter As Byte
     ''' </summary>
     Private Sub Leftbtm_Click(ByVal sender As System.Object, ByVal e As System.Windows.RoutedEventArgs) Handles Leftbtm.Click
         On Error Resume Next
+        Me.MaxVersefinder()
         Me.Verse1.Text = Val(Me.Verse1.Text) + 1            'اگر آیه عدد یکی کمتر نشود
         If Val(Verse1.Text) = 21 And Val(Chapter.Text) = 22 And Bookmarktext.SelectedIndex = 65 Then
             Downbtm.IsEnabled = True
@@ -393,8 +394,7 @@ Dim MaxChapter As Byte
             Upbtm.IsEnabled = False
 
         End If
-        ' Maxverse is still the count for the chapter shown before the step, from the last
-        ' MaxVersefinder call.
+        ' Maxverse is the count for the chapter shown before the step, read at the top.
         If Val(Verse1.Text) > Maxverse Then
 
             Chapter.Text = Val(Chapter.Text) + 1
