@@ -113,12 +113,11 @@ Module CreateParallelTableB
     End Sub
 
     ''' <summary>
-    ''' The number of a book given by its name in the language lan (1 English, else Persian), or
-    ''' by its number.
+    ''' The number of a book given by its Persian name (the fast-access box holds NameBook_Fa
+    ''' whatever the language), or by its number.
     ''' </summary>
-    Private Function BookOf(ByVal lan As String, ByVal book As String) As Byte
+    Private Function BookOf(ByVal book As String) As Byte
         If IsNumeric(book) Then Return CByte(book)
-        If lan = "1" Then Return BibleChapterandVerseInfo.selectbooknumber(Trim(book))
         Return BibleChapterandVerseInfo.selectbooknumber_FA(Trim(book))
     End Function
 
@@ -135,7 +134,7 @@ Module CreateParallelTableB
             cn.Open("PROVIDER=Microsoft.Jet.OLEDB.4.0;DATA SOURCE=" & address)
             cmd.ActiveConnection = cn
             cmd.CommandText = " SELECT * FROM  Bible where ( Book = ? ) And ( Chapter = ? ) And ( ? = 0 Or Verse = ? ) order by verse "
-            For Each value As Integer In {BookOf(lan, book), Val(chapter), verse, verse}
+            For Each value As Integer In {BookOf(book), Val(chapter), verse, verse}
                 cmd.Parameters.Append(cmd.CreateParameter("", ADODB.DataTypeEnum.adInteger, ADODB.ParameterDirectionEnum.adParamInput, 4, value))
             Next
             rs.Open(cmd, , ADODB.CursorTypeEnum.adOpenKeyset, ADODB.LockTypeEnum.adLockOptimistic)
