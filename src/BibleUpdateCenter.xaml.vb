@@ -54,6 +54,7 @@ Public Class BibleUpdateCenter
                 Dim strConnection As String = String.Empty
                 strConnection = "PROVIDER=Microsoft.Jet.OLEDB.4.0;DATA SOURCE=" & path & "bible.idx"
                 adoConn.Open(strConnection)
+                adoConn.Close()
                 Call EncryptFile.unlock(path & "bible.idx")
                 If Me.CheckFileExist.IsChecked = False Then
                 Else

@@ -60,6 +60,7 @@ Partial Public Class CommentaryUpdateCenter
                 connStr = "PROVIDER=Microsoft.Jet.OLEDB.4.0;DATA SOURCE=" & path & "commentary.idx"
 
                 cn.Open(connStr)
+                cn.Close()
                 unlock(path & "commentary.idx")
 
             End If
