@@ -99,7 +99,7 @@ Public Class UpdateCenter
 
     End Sub
 
-    Sub checkfile()
+    Sub checkfile(Optional ByVal again As Boolean = True)
         Try
             Me.Dispatcher.Invoke(New ClearMap(AddressOf ClearMapList))
             Dim i As Integer
@@ -141,7 +141,7 @@ Public Class UpdateCenter
             End If
 
         Catch ex As Exception
-            Call checkfile()
+            If again Then Call checkfile(False)
         End Try
 
     End Sub
