@@ -303,24 +303,28 @@ Public Class BibleUpdateCenter
 
     End Sub
     Public Sub downloadbible()
-        Dispatcher.Invoke(New DisableDownload(AddressOf DisableDownloadButton))
-        Dim ftpres As New FTPLib.FTP()
-        ftpres.Connect(Variable.remoteHost, Variable.remoteUser, Variable.remotePass)
-        ftpres.ChangeDir(remotePathMap)
-        ftpres.OpenDownload("brariren\bible\", strItem & ".bem", True)
+        Try
+            Dispatcher.Invoke(New DisableDownload(AddressOf DisableDownloadButton))
+            Dim ftpres As New FTPLib.FTP()
+            ftpres.Connect(Variable.remoteHost, Variable.remoteUser, Variable.remotePass)
+            ftpres.ChangeDir(remotePathMap)
+            ftpres.OpenDownload("brariren\bible\", strItem & ".bem", True)
 
-        While ftpres.DoDownload() > 0
-            Me.perc = (ftpres.BytesTotal * 100 / ftpres.FileSize)
-            Dispatcher.Invoke(New DownloadFilesDelegate(AddressOf FILLDownloadbar), CInt(ftpres.BytesTotal * 100 / ftpres.FileSize))
-            Console.Write("Downloading: {0}/{1} {2}%", ftpres.BytesTotal, ftpres.FileSize, perc & vbCr)
-            Console.Out.Flush()
-        End While
-        Console.WriteLine("")
-        ' The list is cleared and then rebuilt by checknewfileforupdate, so the freshly installed
-        ' file drops out of the filtered view.
-        Dispatcher.Invoke(New ClearListView(AddressOf ClearListItem))
-        Dispatcher.Invoke(New EnableDownload(AddressOf EnableDownloadButton))
-        Dispatcher.Invoke(New checknewfile(AddressOf checknewfileforupdate))
+            While ftpres.DoDownload() > 0
+                Me.perc = (ftpres.BytesTotal * 100 / ftpres.FileSize)
+                Dispatcher.Invoke(New DownloadFilesDelegate(AddressOf FILLDownloadbar), CInt(ftpres.BytesTotal * 100 / ftpres.FileSize))
+                Console.Write("Downloading: {0}/{1} {2}%", ftpres.BytesTotal, ftpres.FileSize, perc & vbCr)
+                Console.Out.Flush()
+            End While
+            Console.WriteLine("")
+            ' The list is cleared and then rebuilt by checknewfileforupdate, so the freshly installed
+            ' file drops out of the filtered view.
+            Dispatcher.Invoke(New ClearListView(AddressOf ClearListItem))
+            Dispatcher.Invoke(New EnableDownload(AddressOf EnableDownloadButton))
+            Dispatcher.Invoke(New checknewfile(AddressOf checknewfileforupdate))
+        Catch ex As Exception
+
+        End Try
     End Sub
 
     Public Sub ClearListItem()
