@@ -262,11 +262,11 @@ Partial Public Class CommentaryUpdateCenter
                     debug = False
                     logined = False
                     targetFileName = Nothing
-                    Dim myThreadDelegate1 As New System.Threading.ThreadStart(AddressOf downloadcommentary)
+                    Dim myThreadDelegate1 As New System.Threading.ParameterizedThreadStart(AddressOf downloadcommentary)
                     Dim DownloadThread As New System.Threading.Thread(myThreadDelegate1)
                     DownloadThread.SetApartmentState(System.Threading.ApartmentState.STA)
                     DownloadThread.IsBackground = True
-                    DownloadThread.Start()
+                    DownloadThread.Start(strItem)
                 Next
             Else
                 MsgBox("برقراری ارتباط با سرور‌های وب‌سایت مژده، امکان پذیر نمی‌باشد. لطفا کانکشن اینترنت خود را بررسی کنید. در ایران وب سایت مژده فیلتر می‌باشد، لطفا از VPN استفاده کنید و یا از طریق وب‌سایت www.downloads.example فایل‌های مورد نظر خود را دانلود کنید.", MsgBoxStyle.MsgBoxRight Or MsgBoxStyle.MsgBoxRtlReading, "نرم‌افزار مژده")
@@ -277,7 +277,8 @@ Partial Public Class CommentaryUpdateCenter
             Me.Close()
         End Try
     End Sub
-    Public Sub downloadcommentary()
+    ' strItem comes with the thread: by the time it runs, the field names the last chosen item.
+    Public Sub downloadcommentary(ByVal strItem As Object)
         Try
             change = True
             Me.Dispatcher.Invoke(New DisableDownload(AddressOf DisableDownloadButton))

@@ -204,7 +204,7 @@ Public Class UpdateCenter
                     Dim thread1 As New Thread(AddressOf downloadmap)
                     thread1.SetApartmentState(ApartmentState.STA)
                     thread1.IsBackground = True
-                    thread1.Start()
+                    thread1.Start(strItem)
 
                 Next item
             Else
@@ -220,7 +220,8 @@ Public Class UpdateCenter
         End Try
 
     End Sub
-    Sub downloadmap()
+    ' strItem comes with the thread: by the time it runs, the field names the last chosen item.
+    Sub downloadmap(ByVal strItem As Object)
         Try
             Me.Dispatcher.Invoke(New DisableDownload(AddressOf DisableDownloadButton))
             Dim target As FTP = New FTP()
@@ -242,7 +243,7 @@ Public Class UpdateCenter
 
             Me.Dispatcher.Invoke(New EnableDownload(AddressOf EnableDownloadButton))
 
-            Call adddownloadfiletoindex()
+            Call adddownloadfiletoindex(strItem)
 
             Call checkfile()
         Catch ex As Exception
@@ -252,7 +253,7 @@ Public Class UpdateCenter
     Sub ClearListItem()
         ListItem.Items.Clear()
     End Sub
-    Sub adddownloadfiletoindex()
+    Sub adddownloadfiletoindex(ByVal strItem As String)
         On Error Resume Next
 
         Dim DB As New ADODB.Connection
