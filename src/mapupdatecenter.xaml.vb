@@ -99,7 +99,7 @@ Public Class UpdateCenter
 
     End Sub
 
-    Sub checkfile()
+    Sub checkfile(Optional ByVal again As Boolean = True)
         Try
             Me.Dispatcher.Invoke(New ClearMap(AddressOf ClearMapList))
             Dim i As Integer
@@ -141,7 +141,7 @@ Public Class UpdateCenter
             End If
 
         Catch ex As Exception
-            Call checkfile()
+            If again Then Call checkfile(False)
         End Try
 
     End Sub
@@ -204,7 +204,7 @@ Public Class UpdateCenter
                     Dim thread1 As New Thread(AddressOf downloadmap)
                     thread1.SetApartmentState(ApartmentState.STA)
                     thread1.IsBackground = True
-                    thread1.Start()
+                    thread1.Start(strItem)
 
                 Next item
             Else
@@ -220,35 +220,40 @@ Public Class UpdateCenter
         End Try
 
     End Sub
-    Sub downloadmap()
-        Me.Dispatcher.Invoke(New DisableDownload(AddressOf DisableDownloadButton))
-        Dim target As FTP = New FTP()
+    ' strItem comes with the thread: by the time it runs, the field names the last chosen item.
+    Sub downloadmap(ByVal strItem As Object)
+        Try
+            Me.Dispatcher.Invoke(New DisableDownload(AddressOf DisableDownloadButton))
+            Dim target As FTP = New FTP()
 
-        target.Connect(remoteHost, remoteUser, remotePass)
-        target.ChangeDir(remotePathMap)
+            target.Connect(remoteHost, remoteUser, remotePass)
+            target.ChangeDir(remotePathMap)
 
-        target.OpenDownload("brariren\map\", strItem & ".jpm", True)
-        While target.DoDownload() > 0
-            perc = CInt((target.BytesTotal * 100) / target.FileSize)
-            Me.Dispatcher.Invoke(New DownloadFilesDelegate(AddressOf FILLDownloadbar), CInt(target.BytesTotal * 100 / target.FileSize))
-            Console.Write("Downloading: {0}/{1} {2}%", target.BytesTotal, target.FileSize, perc & vbCr)
-            Console.Out.Flush()
-        End While
+            target.OpenDownload("brariren\map\", strItem & ".jpm", True)
+            While target.DoDownload() > 0
+                perc = CInt((target.BytesTotal * 100) / target.FileSize)
+                Me.Dispatcher.Invoke(New DownloadFilesDelegate(AddressOf FILLDownloadbar), CInt(target.BytesTotal * 100 / target.FileSize))
+                Console.Write("Downloading: {0}/{1} {2}%", target.BytesTotal, target.FileSize, perc & vbCr)
+                Console.Out.Flush()
+            End While
 
-        Console.WriteLine("")
+            Console.WriteLine("")
 
-        Me.Dispatcher.Invoke(New ClearListView(AddressOf ClearListItem))
+            Me.Dispatcher.Invoke(New ClearListView(AddressOf ClearListItem))
 
-        Me.Dispatcher.Invoke(New EnableDownload(AddressOf EnableDownloadButton))
+            Me.Dispatcher.Invoke(New EnableDownload(AddressOf EnableDownloadButton))
 
-        Call adddownloadfiletoindex()
+            Call adddownloadfiletoindex(strItem)
 
-        Call checkfile()
+            Call checkfile()
+        Catch ex As Exception
+
+        End Try
     End Sub
     Sub ClearListItem()
         ListItem.Items.Clear()
     End Sub
-    Sub adddownloadfiletoindex()
+    Sub adddownloadfiletoindex(ByVal strItem As String)
         On Error Resume Next
 
         Dim DB As New ADODB.Connection
