@@ -5,4 +5,6 @@ cd "$(dirname "$0")"
 dotnet build Tests.vbproj -nologo -v q -clp:ErrorsOnly
 runner="$(dotnet nuget locals global-packages -l | sed 's/^global-packages: //')/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe"
 cd bin/Debug/net48
-MONO_IOMAP=all mono "$runner" Tests.dll -noappdomain
+# The runner is started from a copy beside the tests, so AppDomain's BaseDirectory is this folder.
+cp "$(dirname "$runner")"/xunit.* .
+MONO_IOMAP=all mono xunit.console.exe Tests.dll -noappdomain
