@@ -44,18 +44,18 @@ Public Class TabDocReader
       MainFlowDocReader = Reader
 
       Dim tabnumberget As Byte = giveTab()
-      AddVerse(fd(tabnumberget - 1))
-      LoadMarkup(sender, tabnumberget, BibleChapterandVerseInfo.Booknumber, BibleChapterandVerseInfo.Bookchapter)
+      winmain.AddVerse(fd(tabnumberget - 1))
+      winmain.LoadMarkup(tabnumberget, BibleChapterandVerseInfo.Booknumber, BibleChapterandVerseInfo.Bookchapter)
       Reader.Focus()
     Catch ex As Exception
       Dim Reader As FlowDocumentReader = CType(sender, FlowDocumentReader)
       MainFlowDocReader = Reader
       Dim tabnumberget As Byte = giveTab()
-      AddVerse(fd(tabnumberget - 1))
+      winmain.AddVerse(fd(tabnumberget - 1))
       BibleChapterandVerseInfo.Booknumber = 43
       BibleChapterandVerseInfo.Bookchapter = 3
       BibleChapterandVerseInfo.Versenumber = 16
-      LoadMarkup(sender, tabnumberget, BibleChapterandVerseInfo.Booknumber, BibleChapterandVerseInfo.Bookchapter)
+      winmain.LoadMarkup(tabnumberget, BibleChapterandVerseInfo.Booknumber, BibleChapterandVerseInfo.Bookchapter)
       Reader.Focus()
     End Try
   End Sub
