@@ -48,7 +48,7 @@ Public Class VisibilityofBible
             MsgBox("شما نمی‌توانید این ترجمه را غیر فعال کنید", MsgBoxStyle.MsgBoxRight + MsgBoxStyle.MsgBoxRtlReading, "نرم‌افزار مژده")
             Exit Sub
         End If
-        For j = LBound(CheckFolderandFile.biblefilename) + 1 To UBound(CheckFolderandFile.biblefilename) - 1
+        For j = LBound(CheckFolderandFile.biblefilename) To UBound(CheckFolderandFile.biblefilename) - 1
 
             If CheckFolderandFile.biblefilename(j).TabName = ShowBible.SelectedItem.ToString() Then
                 a = CheckFolderandFile.biblefilename(j).FileName
