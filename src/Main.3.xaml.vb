@@ -303,7 +303,7 @@ Partial Public Class Main
             ' The verse info must be set before this call and the calls below, because each one
             ' reads BibleChapterandVerseInfo.
             AddVerse(fd(tabno - 1))
-            LoadMarkup(CStr(tabno - 1), CInt(BibleChapterandVerseInfo.Booknumber), CInt(BibleChapterandVerseInfo.Bookchapter))
+            LoadMarkup(CStr(tabno), CInt(BibleChapterandVerseInfo.Booknumber), CInt(BibleChapterandVerseInfo.Bookchapter))
             fd(tabno - 1).Blocks.FirstBlock.FlowDirection = System.Windows.FlowDirection.RightToLeft
             fd(tabno - 1).Focus()
             Global.Brariren.RecentBook.SaveRecent()

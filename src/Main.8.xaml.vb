@@ -73,6 +73,7 @@ Partial Public Class Main
                     BibleChapterandVerseInfo.Bookchapter = FastAccessChapter.Text
                     BibleChapterandVerseInfo.Versenumber = FastAccessVerse.Text
                     AddVerse(fd(x - 1))
+                    LoadMarkup(x, booknumber, BibleChapterandVerseInfo.Bookchapter)
 
                     ' This is set after AddVerse so the newly filled document shows its first
                     ' block right-to-left for Persian text.
