@@ -404,11 +404,13 @@ Module SaveandLoad
     Public Sub xmlReader()
         Try
 
-            Dim reader As New XmlTextReader("bibleinfo.xml")
-            ' With no resolver, the reader does not fetch external resources named in the file.
-            reader.XmlResolver = Nothing
             Dim ds As New DataSet
-            ds.ReadXml(reader)
+            ' Closed on every path, or the file stays open and SaveversonExit cannot rewrite it.
+            Using reader As New XmlTextReader("bibleinfo.xml")
+                ' With no resolver, the reader does not fetch external resources named in the file.
+                reader.XmlResolver = Nothing
+                ds.ReadXml(reader)
+            End Using
             ' ReadXml turns each BibleHolder into a row of Tables(0), and the items are read by
             ' column position, so book, Chapter and Verse must keep the order in which createNode
             ' writes them.

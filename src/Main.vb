@@ -204,6 +204,7 @@ Partial Public Class Main
             FastAccessChapter.Text = Bookchapter
             FastAccessVerse.Text = Versenumber
             FastAccessChapter.Focus()
+            SearchPan.IsPinned = xmlReaderbottom("SearchPan.xml")
 
 
         Catch ex As Exception

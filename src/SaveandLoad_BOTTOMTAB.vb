@@ -45,12 +45,13 @@ Module SaveandLoad_BOTTOMTAB
         Try
 
 
-            Dim reader As New XmlTextReader(name)
-            ' With no resolver, no external DTDs or entities are fetched while parsing.
-            reader.XmlResolver = Nothing
             Dim DS As New DataSet
-            DS.ReadXml(reader)
-            reader.Close()
+            ' Closed on a broken file too, or the file stays open and cannot be saved again.
+            Using reader As New XmlTextReader(name)
+                ' With no resolver, no external DTDs or entities are fetched while parsing.
+                reader.XmlResolver = Nothing
+                DS.ReadXml(reader)
+            End Using
 
             ' DataSet inference maps tabStatus to a table with a status column, so the first cell
             ' holds the saved text. A missing file, table or row throws, and the caller gets
