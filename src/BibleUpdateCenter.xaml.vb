@@ -281,14 +281,14 @@ Public Class BibleUpdateCenter
                     debug = False
                     logined = False
                     targetFileName = Nothing
-                    ' downloadbible reads strItem and remotePathMap from fields, so both must be
-                    ' set before Start.
-                    Dim newThread As New Thread(AddressOf downloadbible)
+                    ' downloadbible reads remotePathMap from its field, so it must be set before
+                    ' Start; the file name goes with the thread.
+                    Dim newThread As New Thread(New ParameterizedThreadStart(AddressOf downloadbible))
                     newThread.SetApartmentState(ApartmentState.STA)
                     ' As a background thread it does not keep the process alive after the dialog
                     ' closes.
                     newThread.IsBackground = True
-                    newThread.Start()
+                    newThread.Start(strItem)
 
                 Next
             Else
@@ -302,29 +302,26 @@ Public Class BibleUpdateCenter
         End Try
 
     End Sub
-    Public Sub downloadbible()
-        Try
-            Dispatcher.Invoke(New DisableDownload(AddressOf DisableDownloadButton))
-            Dim ftpres As New FTPLib.FTP()
-            ftpres.Connect(Variable.remoteHost, Variable.remoteUser, Variable.remotePass)
-            ftpres.ChangeDir(remotePathMap)
-            ftpres.OpenDownload("brariren\bible\", strItem & ".bem", True)
+    ' strItem comes with the thread: by the time it runs, the field names the last chosen item.
+    Public Sub downloadbible(ByVal strItem As Object)
+        Dispatcher.Invoke(New DisableDownload(AddressOf DisableDownloadButton))
+        Dim ftpres As New FTPLib.FTP()
+        ftpres.Connect(Variable.remoteHost, Variable.remoteUser, Variable.remotePass)
+        ftpres.ChangeDir(remotePathMap)
+        ftpres.OpenDownload("brariren\bible\", strItem & ".bem", True)
 
-            While ftpres.DoDownload() > 0
-                Me.perc = (ftpres.BytesTotal * 100 / ftpres.FileSize)
-                Dispatcher.Invoke(New DownloadFilesDelegate(AddressOf FILLDownloadbar), CInt(ftpres.BytesTotal * 100 / ftpres.FileSize))
-                Console.Write("Downloading: {0}/{1} {2}%", ftpres.BytesTotal, ftpres.FileSize, perc & vbCr)
-                Console.Out.Flush()
-            End While
-            Console.WriteLine("")
-            ' The list is cleared and then rebuilt by checknewfileforupdate, so the freshly installed
-            ' file drops out of the filtered view.
-            Dispatcher.Invoke(New ClearListView(AddressOf ClearListItem))
-            Dispatcher.Invoke(New EnableDownload(AddressOf EnableDownloadButton))
-            Dispatcher.Invoke(New checknewfile(AddressOf checknewfileforupdate))
-        Catch ex As Exception
-
-        End Try
+        While ftpres.DoDownload() > 0
+            Me.perc = (ftpres.BytesTotal * 100 / ftpres.FileSize)
+            Dispatcher.Invoke(New DownloadFilesDelegate(AddressOf FILLDownloadbar), CInt(ftpres.BytesTotal * 100 / ftpres.FileSize))
+            Console.Write("Downloading: {0}/{1} {2}%", ftpres.BytesTotal, ftpres.FileSize, perc & vbCr)
+            Console.Out.Flush()
+        End While
+        Console.WriteLine("")
+        ' The list is cleared and then rebuilt by checknewfileforupdate, so the freshly installed
+        ' file drops out of the filtered view.
+        Dispatcher.Invoke(New ClearListView(AddressOf ClearListItem))
+        Dispatcher.Invoke(New EnableDownload(AddressOf EnableDownloadButton))
+        Dispatcher.Invoke(New checknewfile(AddressOf checknewfileforupdate))
     End Sub
 
     Public Sub ClearListItem()

@@ -222,33 +222,29 @@ Public Class UpdateCenter
     End Sub
     ' strItem comes with the thread: by the time it runs, the field names the last chosen item.
     Sub downloadmap(ByVal strItem As Object)
-        Try
-            Me.Dispatcher.Invoke(New DisableDownload(AddressOf DisableDownloadButton))
-            Dim target As FTP = New FTP()
+        Me.Dispatcher.Invoke(New DisableDownload(AddressOf DisableDownloadButton))
+        Dim target As FTP = New FTP()
 
-            target.Connect(remoteHost, remoteUser, remotePass)
-            target.ChangeDir(remotePathMap)
+        target.Connect(remoteHost, remoteUser, remotePass)
+        target.ChangeDir(remotePathMap)
 
-            target.OpenDownload("brariren\map\", strItem & ".jpm", True)
-            While target.DoDownload() > 0
-                perc = CInt((target.BytesTotal * 100) / target.FileSize)
-                Me.Dispatcher.Invoke(New DownloadFilesDelegate(AddressOf FILLDownloadbar), CInt(target.BytesTotal * 100 / target.FileSize))
-                Console.Write("Downloading: {0}/{1} {2}%", target.BytesTotal, target.FileSize, perc & vbCr)
-                Console.Out.Flush()
-            End While
+        target.OpenDownload("brariren\map\", strItem & ".jpm", True)
+        While target.DoDownload() > 0
+            perc = CInt((target.BytesTotal * 100) / target.FileSize)
+            Me.Dispatcher.Invoke(New DownloadFilesDelegate(AddressOf FILLDownloadbar), CInt(target.BytesTotal * 100 / target.FileSize))
+            Console.Write("Downloading: {0}/{1} {2}%", target.BytesTotal, target.FileSize, perc & vbCr)
+            Console.Out.Flush()
+        End While
 
-            Console.WriteLine("")
+        Console.WriteLine("")
 
-            Me.Dispatcher.Invoke(New ClearListView(AddressOf ClearListItem))
+        Me.Dispatcher.Invoke(New ClearListView(AddressOf ClearListItem))
 
-            Me.Dispatcher.Invoke(New EnableDownload(AddressOf EnableDownloadButton))
+        Me.Dispatcher.Invoke(New EnableDownload(AddressOf EnableDownloadButton))
 
-            Call adddownloadfiletoindex(strItem)
+        Call adddownloadfiletoindex(strItem)
 
-            Call checkfile()
-        Catch ex As Exception
-
-        End Try
+        Call checkfile()
     End Sub
     Sub ClearListItem()
         ListItem.Items.Clear()
