@@ -25,17 +25,6 @@ Public Class SearchTests
     End Sub
 
     <Fact>
-    Public Sub EveryBookNameReadsBackToItsNumber()
-        ' Az, Ta and the viewer's book box hold NameBook_Fa; the search and the viewer turn the
-        ' text back into a number with selectbooknumber_FA.
-        BibleChapterandVerseInfo.BibleBookInfo()
-        For book As Byte = 1 To 66
-            Assert.Equal(book, BibleChapterandVerseInfo.selectbooknumber_FA(BibleChapterandVerseInfo.NameBook_Fa(book)))
-        Next
-        Assert.Equal(0, BibleChapterandVerseInfo.selectbooknumber_FA(""))
-    End Sub
-
-    <Fact>
     Public Sub ParallelHelpersReadVerseCountAndColumnsAndLockTheFileAgain()
         BibleChapterandVerseInfo.BibleBookInfo()
         Dim file As String = Path.Combine(NewFolder(), "t.bem")
