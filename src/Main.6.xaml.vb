@@ -218,14 +218,11 @@ Partial Public Class Main
                 ' has in that row.
                 For r1 = 1 To rs1.RecordCount
 
-                    If table.RowGroups(0).Rows.Count <= r1 Then table.RowGroups(0).Rows.Add(New TableRow())
-
-
                     ' A row is added only where the translations to the left had none, and a column
                     ' left without a cell in this row gets a blank one, so the text lands in column
                     ' 1. Example: with 30 verses in the first translation and 31 here, row 31 gets
                     ' a blank cell and then verse 31.
-                    Do While table.RowGroups(0).Rows(r1).Cells.Count < 1 : table.RowGroups(0).Rows(r1).Cells.Add(New TableCell()) : Loop
+                    PadRow(table, r1, 1)
                     ' The verse number, Verse2 and the text form a single run here, so numbers in
                     ' this column are not links.
                     table.RowGroups(0).Rows(r1).Cells.Add(New TableCell(New Paragraph(New Run(Str(rs1.Fields.Item("VERSE").Value) + rs1.Fields.Item("VERSE2").Value + "   " + PersianChar.ChangeWord(rs1.Fields.Item("Scripture").Value)))))
@@ -336,10 +333,9 @@ Partial Public Class Main
                 Next
                 For r1 = 1 To rs1.RecordCount
 
-                    If table.RowGroups(0).Rows.Count <= r1 Then table.RowGroups(0).Rows.Add(New TableRow())
+                    PadRow(table, r1, 1)
 
 
-                    Do While table.RowGroups(0).Rows(r1).Cells.Count < 1 : table.RowGroups(0).Rows(r1).Cells.Add(New TableCell()) : Loop
 
                     table.RowGroups(0).Rows(r1).Cells.Add(New TableCell(New Paragraph(New Run(Str(rs1.Fields.Item("VERSE").Value) + rs1.Fields.Item("VERSE2").Value + "   " + PersianChar.ChangeWord(rs1.Fields.Item("Scripture").Value)))))
                     If r1 Mod 2 = 0 Then table.RowGroups(0).Rows(r1).Background = System.Windows.Media.Brushes.LightBlue
@@ -358,8 +354,7 @@ Partial Public Class Main
                 ' in this row.
                 For r2 = 1 To rs2.RecordCount
 
-                    If table.RowGroups(0).Rows.Count <= r2 Then table.RowGroups(0).Rows.Add(New TableRow())
-                    Do While table.RowGroups(0).Rows(r2).Cells.Count < 2 : table.RowGroups(0).Rows(r2).Cells.Add(New TableCell()) : Loop
+                    PadRow(table, r2, 2)
                     table.RowGroups(0).Rows(r2).Cells.Add(New TableCell(New Paragraph(New Run(Str(rs2.Fields.Item("VERSE").Value) + rs2.Fields.Item("VERSE2").Value + "   " + PersianChar.ChangeWord(rs2.Fields.Item("Scripture").Value)))))
                     If r2 Mod 2 = 0 Then table.RowGroups(0).Rows(r2).Background = System.Windows.Media.Brushes.LightBlue
                     If CheckFolderandFile.biblefilename(Parallel3.SelectedIndex - 1).lan = "r" Then
@@ -475,9 +470,8 @@ Partial Public Class Main
                 Next
                 For r1 = 1 To rs1.RecordCount
 
-                    If table.RowGroups(0).Rows.Count <= r1 Then table.RowGroups(0).Rows.Add(New TableRow())
+                    PadRow(table, r1, 1)
 
-                    Do While table.RowGroups(0).Rows(r1).Cells.Count < 1 : table.RowGroups(0).Rows(r1).Cells.Add(New TableCell()) : Loop
                     table.RowGroups(0).Rows(r1).Cells.Add(New TableCell(New Paragraph(New Run(Str(rs1.Fields.Item("VERSE").Value) + rs1.Fields.Item("VERSE2").Value + "   " + PersianChar.ChangeWord(rs1.Fields.Item("Scripture").Value)))))
 
                     If r1 Mod 2 = 0 Then table.RowGroups(0).Rows(r1).Background = System.Windows.Media.Brushes.LightBlue
@@ -494,8 +488,7 @@ Partial Public Class Main
 
                 For r2 = 1 To rs2.RecordCount
 
-                    If table.RowGroups(0).Rows.Count <= r2 Then table.RowGroups(0).Rows.Add(New TableRow())
-                    Do While table.RowGroups(0).Rows(r2).Cells.Count < 2 : table.RowGroups(0).Rows(r2).Cells.Add(New TableCell()) : Loop
+                    PadRow(table, r2, 2)
                     table.RowGroups(0).Rows(r2).Cells.Add(New TableCell(New Paragraph(New Run(Str(rs2.Fields.Item("VERSE").Value) + rs2.Fields.Item("VERSE2").Value + "   " + PersianChar.ChangeWord(rs2.Fields.Item("Scripture").Value)))))
 
                     If r2 Mod 2 = 0 Then table.RowGroups(0).Rows(r2).Background = System.Windows.Media.Brushes.LightBlue
@@ -512,8 +505,7 @@ Partial Public Class Main
                 ' The fourth column likewise fills the columns to its left with blank cells.
                 For r3 = 1 To rs3.RecordCount
 
-                    If table.RowGroups(0).Rows.Count <= r3 Then table.RowGroups(0).Rows.Add(New TableRow())
-                    Do While table.RowGroups(0).Rows(r3).Cells.Count < 3 : table.RowGroups(0).Rows(r3).Cells.Add(New TableCell()) : Loop
+                    PadRow(table, r3, 3)
                     table.RowGroups(0).Rows(r3).Cells.Add(New TableCell(New Paragraph(New Run(Str(rs3.Fields.Item("VERSE").Value) + rs3.Fields.Item("VERSE2").Value + "   " + PersianChar.ChangeWord(rs3.Fields.Item("Scripture").Value)))))
 
                     If r3 Mod 2 = 0 Then table.RowGroups(0).Rows(r3).Background = System.Windows.Media.Brushes.LightBlue
@@ -644,10 +636,9 @@ Partial Public Class Main
                 Next
                 For r1 = 1 To rs1.RecordCount
 
-                    If table.RowGroups(0).Rows.Count <= r1 Then table.RowGroups(0).Rows.Add(New TableRow())
+                    PadRow(table, r1, 1)
 
 
-                    Do While table.RowGroups(0).Rows(r1).Cells.Count < 1 : table.RowGroups(0).Rows(r1).Cells.Add(New TableCell()) : Loop
                     table.RowGroups(0).Rows(r1).Cells.Add(New TableCell(New Paragraph(New Run(Str(rs1.Fields.Item("VERSE").Value) + rs1.Fields.Item("VERSE2").Value + "   " + PersianChar.ChangeWord(rs1.Fields.Item("Scripture").Value)))))
                     If r1 Mod 2 = 0 Then table.RowGroups(0).Rows(r1).Background = System.Windows.Media.Brushes.LightBlue
 
@@ -665,9 +656,8 @@ Partial Public Class Main
 
                 For r2 = 1 To rs2.RecordCount
 
-                    If table.RowGroups(0).Rows.Count <= r2 Then table.RowGroups(0).Rows.Add(New TableRow())
+                    PadRow(table, r2, 2)
 
-                    Do While table.RowGroups(0).Rows(r2).Cells.Count < 2 : table.RowGroups(0).Rows(r2).Cells.Add(New TableCell()) : Loop
                     table.RowGroups(0).Rows(r2).Cells.Add(New TableCell(New Paragraph(New Run(Str(rs2.Fields.Item("VERSE").Value) + rs2.Fields.Item("VERSE2").Value + "   " + PersianChar.ChangeWord(rs2.Fields.Item("Scripture").Value)))))
 
                     If r2 Mod 2 = 0 Then table.RowGroups(0).Rows(r2).Background = System.Windows.Media.Brushes.LightBlue
@@ -681,8 +671,7 @@ Partial Public Class Main
                 Next
                 For r4 = 1 To rs3.RecordCount
 
-                    If table.RowGroups(0).Rows.Count <= r4 Then table.RowGroups(0).Rows.Add(New TableRow())
-                    Do While table.RowGroups(0).Rows(r4).Cells.Count < 3 : table.RowGroups(0).Rows(r4).Cells.Add(New TableCell()) : Loop
+                    PadRow(table, r4, 3)
 
                     table.RowGroups(0).Rows(r4).Cells.Add(New TableCell(New Paragraph(New Run(Str(rs3.Fields.Item("VERSE").Value) + rs3.Fields.Item("VERSE2").Value + "   " + PersianChar.ChangeWord(rs3.Fields.Item("Scripture").Value)))))
                     If r4 Mod 2 = 0 Then table.RowGroups(0).Rows(r4).Background = System.Windows.Media.Brushes.LightBlue
@@ -700,8 +689,7 @@ Partial Public Class Main
                 ' sets direction on cell index 4.
                 For r5 = 1 To rs4.RecordCount
 
-                    If table.RowGroups(0).Rows.Count <= r5 Then table.RowGroups(0).Rows.Add(New TableRow())
-                    Do While table.RowGroups(0).Rows(r5).Cells.Count < 4 : table.RowGroups(0).Rows(r5).Cells.Add(New TableCell()) : Loop
+                    PadRow(table, r5, 4)
                     table.RowGroups(0).Rows(r5).Cells.Add(New TableCell(New Paragraph(New Run(Str(rs4.Fields.Item("VERSE").Value) + rs4.Fields.Item("VERSE2").Value + "   " + PersianChar.ChangeWord(rs4.Fields.Item("Scripture").Value)))))
                     If r5 Mod 2 = 0 Then table.RowGroups(0).Rows(r5).Background = System.Windows.Media.Brushes.LightBlue
 
@@ -756,5 +744,13 @@ Partial Public Class Main
         TextParallel.Blocks.Add(p)
         ' Focus is taken last, so it lands on the finished document.
         TextParallel.Focus()
+    End Sub
+    ''' <summary>
+    ''' Gives the table row r, and a cell in each of its first cells columns (a blank one where
+    ''' the translation of that column has no verse there), so the next cell lands in column cells.
+    ''' </summary>
+    Private Shared Sub PadRow(ByVal table As Table, ByVal r As Integer, ByVal cells As Integer)
+        If table.RowGroups(0).Rows.Count <= r Then table.RowGroups(0).Rows.Add(New TableRow())
+        Do While table.RowGroups(0).Rows(r).Cells.Count < cells : table.RowGroups(0).Rows(r).Cells.Add(New TableCell()) : Loop
     End Sub
 End Class
