@@ -69,9 +69,6 @@ Module BibleChapterandVerseInfo
     ''' value is not a number in 0..255.
     ''' </summary>
     Public Sub BibleBookInfo()
-        ' Resets the verse before the names are loaded, so any caller starts from verse "0".
-        Versenumber = 0
-
         'Name of every Book
         NameBook_Fa(1) = ChrW(&H81) & "پیدایش"
         ' From here on the Persian names carry no extra leading character. Each string must
