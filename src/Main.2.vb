@@ -147,7 +147,7 @@ Partial Public Class Main
             AddVerse(fd(CTlocal - 1))
             txtNote.Text = Note.LoadNote()
             addcommentarytext(0)
-            Comentarytree.SelectedItem = Comentarytree.Items(0)
+            If Comentarytree.Items.Count > 0 Then Comentarytree.SelectedItem = Comentarytree.Items(0)
 
             Dim CTinsort As Byte = SortArrayParallel()
             TextParallel.Blocks.Clear()
@@ -203,7 +203,7 @@ Partial Public Class Main
             AddVerse(fd(CTlocal - 1))
             txtNote.Text = Note.LoadNote()
             addcommentarytext(0)
-            Comentarytree.SelectedItem = Comentarytree.Items(0)
+            If Comentarytree.Items.Count > 0 Then Comentarytree.SelectedItem = Comentarytree.Items(0)
 
             Dim CTinsort As Byte = SortArrayParallel()
             TextParallel.Blocks.Clear()
