@@ -23,12 +23,14 @@ Public Class ReadingTests
     End Sub
 
     ''' <summary>
-    ''' The list query of fillfastaccessbook() fills the book box with every book; the search
-    ''' query of fillfastaccessbook(str) puts the last matching row's name in the box, which
-    ''' FastAccessVerse_KeyUp turns into a number through selectbooknumber_FA.
+    ''' The list query of fillfastaccessbook() and of the verse viewer lists every book in canonical
+    ''' order (the viewer steps and counts by list position). A search puts a matching row's name in
+    ''' the box, the last one in fast access and the first one in the viewer, and the box is then
+    ''' turned into a number through selectbooknumber_FA: every listed name and every key of a row
+    ''' must give that row's book under both rules.
     ''' </summary>
     <Fact>
-    Public Sub ShippedBooklistListsEveryBookAndSearchFindsIt()
+    Public Sub ShippedBooklistListsTheBooksInOrderAndEachNameAndKeyFindsItsBook()
         BibleChapterandVerseInfo.BibleBookInfo()
         Dim copy As String = Path.Combine(NewFolder(), "booklist.dat")
         File.Copy(Path.Combine(Data, "booklist.dat"), copy)
@@ -39,14 +41,16 @@ Public Class ReadingTests
         Dim rs As New ADODB.Recordset
         rs.Open(" SELECT *  FROM  Info" & " where (BookSearch  LIKE '%" & Trim(";") & "%' ) ", cn, 1, 3)
         Dim listed As New List(Of String)
+        Dim keys As New List(Of String())
         For i = 1 To rs.RecordCount
             listed.Add(rs.Fields("BookName").Value)
+            keys.Add(Split(rs.Fields("BookSearch").Value, ";"))
             rs.MoveNext()
         Next
         rs.Close()
-        Assert.Equal(NameBook_Fa.Skip(1).OrderBy(Function(n) n), listed.OrderBy(Function(n) n))
+        Assert.Equal(NameBook_Fa.Skip(1).Take(66), listed)
 
-        Dim search = Function(str As String) As Byte
+        Dim search = Function(str As String, lastWins As Boolean) As Byte
                          Dim cmd As New ADODB.Command
                          cmd.ActiveConnection = cn
                          cmd.CommandText = " SELECT *  FROM  Info" & " where (BookSearch  LIKE ? ) "
@@ -55,21 +59,19 @@ Public Class ReadingTests
                          found.Open(cmd, , 1, 3)
                          Dim text As String = str
                          For i = 1 To found.RecordCount
-                             text = found.Fields("BookName").Value
+                             If lastWins OrElse i = 1 Then text = found.Fields("BookName").Value
                              found.MoveNext()
                          Next
                          found.Close()
                          Return BibleChapterandVerseInfo.selectbooknumber_FA(Trim(text))
                      End Function
-        ' The box holds a full name after a choice from the list; Enter or leaving the box
-        ' searches with it again and must keep that book (Lamentations' row comes before
-        ' Jeremiah's, whose name it contains).
         For i As Byte = 1 To 66
-            Assert.Equal(i, search(NameBook_Fa(i)))
+            For Each key As String In keys(i - 1).Concat({listed(i - 1)})
+                Assert.Equal(i, search(key, True))
+                Assert.Equal(i, search(key, False))
+            Next
         Next
-        Assert.Equal(1, search("Gen"))
-        Assert.Equal(20, search("امث"))
-        Assert.Equal(0, search("Genesis2"))
+        Assert.Equal(0, search("Genesis2", True))
         cn.Close()
     End Sub
 
@@ -101,7 +103,7 @@ Public Class ReadingTests
 
     ''' <summary>
     ''' A start reads the place (xmlReader), the close writes it (SaveversonExit), the next start
-    ''' reads it back; a missing or broken file gives John 3:16.
+    ''' reads it back and keeps it, verse too; a missing or broken file gives John 3:16.
     ''' </summary>
     <Fact>
     Public Sub LastPlaceWrittenOnCloseIsReadAtStart()
@@ -113,7 +115,11 @@ Public Class ReadingTests
 
             Booknumber = "40" : Bookchapter = "5" : Versenumber = "3"
             SaveandLoad.SaveversonExit()
+            Versenumber = "1"
+            ' As DoSomething starts: the place is read, then the book tables are filled.
             SaveandLoad.xmlReader()
+            BibleChapterandVerseInfo.BibleBookInfo()
+            Assert.Equal({"40", "5", "3"}, {Booknumber, Bookchapter, Versenumber})
             Booknumber = "19" : Bookchapter = "23" : Versenumber = "1"
             SaveandLoad.SaveversonExit()
             Booknumber = "1" : Bookchapter = "1" : Versenumber = "1"
