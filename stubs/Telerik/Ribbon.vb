@@ -71,11 +71,18 @@ Namespace Telerik.Windows.Controls
         End Sub
     End Class
 
-    ''' <summary>A ribbon tab: its groups side by side.</summary>
+    ''' <summary>A ribbon tab: its groups side by side, below a header of its natural size.</summary>
     <ContentProperty("Items")>
     Public Class RadRibbonTab
         Inherits TabItem
         Private ReadOnly _panel As New StackPanel With {.Orientation = Orientation.Horizontal}
+
+        ' A TabItem is the header: a Height or Width set on the tab would size the header and
+        ' leave the groups below it no room, so both stay Auto.
+        Shared Sub New()
+            HeightProperty.OverrideMetadata(GetType(RadRibbonTab), New FrameworkPropertyMetadata(Double.NaN, Nothing, Function(d, v) Double.NaN))
+            WidthProperty.OverrideMetadata(GetType(RadRibbonTab), New FrameworkPropertyMetadata(Double.NaN, Nothing, Function(d, v) Double.NaN))
+        End Sub
 
         Public Sub New()
             Content = _panel
