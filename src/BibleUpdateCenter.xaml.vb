@@ -101,6 +101,7 @@ Public Class BibleUpdateCenter
             Dispatcher.Invoke(New checknewfile(AddressOf checknewfileforupdate))
         Catch ex As Exception
             Console.WriteLine(ex.Message)
+            Dispatcher.Invoke(New DownloadError(AddressOf DownloadFailed), ex.Message)
         End Try
     End Sub
     Public Sub FILLDownloadbar(ByVal PERCENT As Integer)
@@ -217,6 +218,15 @@ Public Class BibleUpdateCenter
         Me.CheckFileExist.IsEnabled = True
         MsgBox("دانلود با موفقیت به پایان رسید", MsgBoxStyle.MsgBoxRight + MsgBoxStyle.MsgBoxRtlReading, "نرم‌افزار مژده")
     End Sub
+    ''' <summary>
+    ''' After a failed fetch the buttons come back, and the user is told why.
+    ''' </summary>
+    Public Sub DownloadFailed(ByVal message As String)
+        Me.DownloadSelectedItem.IsEnabled = True
+        Me.CheckNewUpdate.IsEnabled = True
+        Me.CheckFileExist.IsEnabled = True
+        MsgBox(message, MsgBoxStyle.MsgBoxRight + MsgBoxStyle.MsgBoxRtlReading, "Brariren")
+    End Sub
     Private itm As System.Windows.Controls.ListViewItem
     Private strItem As String
     ''' <summary>
@@ -304,24 +314,30 @@ Public Class BibleUpdateCenter
     End Sub
     ' strItem comes with the thread: by the time it runs, the field names the last chosen item.
     Public Sub downloadbible(ByVal strItem As Object)
-        Dispatcher.Invoke(New DisableDownload(AddressOf DisableDownloadButton))
-        Dim ftpres As New FTPLib.FTP()
-        ftpres.Connect(Variable.remoteHost, Variable.remoteUser, Variable.remotePass)
-        ftpres.ChangeDir(remotePathMap)
-        ftpres.OpenDownload("brariren\bible\", strItem & ".bem", True)
+        Try
+            Dispatcher.Invoke(New DisableDownload(AddressOf DisableDownloadButton))
+            Dim ftpres As New FTPLib.FTP()
+            ftpres.Connect(Variable.remoteHost, Variable.remoteUser, Variable.remotePass)
+            ftpres.ChangeDir(remotePathMap)
+            ftpres.OpenDownload("brariren\bible\", strItem & ".bem", True)
 
-        While ftpres.DoDownload() > 0
-            Me.perc = (ftpres.BytesTotal * 100 / ftpres.FileSize)
-            Dispatcher.Invoke(New DownloadFilesDelegate(AddressOf FILLDownloadbar), CInt(ftpres.BytesTotal * 100 / ftpres.FileSize))
-            Console.Write("Downloading: {0}/{1} {2}%", ftpres.BytesTotal, ftpres.FileSize, perc & vbCr)
-            Console.Out.Flush()
-        End While
-        Console.WriteLine("")
-        ' The list is cleared and then rebuilt by checknewfileforupdate, so the freshly installed
-        ' file drops out of the filtered view.
-        Dispatcher.Invoke(New ClearListView(AddressOf ClearListItem))
-        Dispatcher.Invoke(New EnableDownload(AddressOf EnableDownloadButton))
-        Dispatcher.Invoke(New checknewfile(AddressOf checknewfileforupdate))
+            While ftpres.DoDownload() > 0
+                Me.perc = (ftpres.BytesTotal * 100 / ftpres.FileSize)
+                Dispatcher.Invoke(New DownloadFilesDelegate(AddressOf FILLDownloadbar), CInt(ftpres.BytesTotal * 100 / ftpres.FileSize))
+                Console.Write("Downloading: {0}/{1} {2}%", ftpres.BytesTotal, ftpres.FileSize, perc & vbCr)
+                Console.Out.Flush()
+            End While
+            Console.WriteLine("")
+            ' The list is cleared and then rebuilt by checknewfileforupdate, so the freshly
+            ' installed file drops out of the filtered view.
+            Dispatcher.Invoke(New ClearListView(AddressOf ClearListItem))
+            Dispatcher.Invoke(New EnableDownload(AddressOf EnableDownloadButton))
+            Dispatcher.Invoke(New checknewfile(AddressOf checknewfileforupdate))
+        Catch ex As Exception
+            ' A partial file would pass for an installed translation, so it goes.
+            If My.Computer.FileSystem.FileExists("brariren\bible\" & strItem & ".bem") Then My.Computer.FileSystem.DeleteFile("brariren\bible\" & strItem & ".bem")
+            Dispatcher.Invoke(New DownloadError(AddressOf DownloadFailed), ex.Message)
+        End Try
     End Sub
 
     Public Sub ClearListItem()
@@ -449,4 +465,5 @@ Public Class BibleUpdateCenter
     Protected Delegate Sub Updatedelegate(ByVal progress As Integer)
     Protected Delegate Sub addfiletolistitem(ByVal value As String)
     Protected Delegate Sub checknewfile()
+    Protected Delegate Sub DownloadError(ByVal message As String)
 End Class

@@ -98,6 +98,7 @@ Partial Public Class CommentaryUpdateCenter
             Me.Dispatcher.Invoke(New checknewfile(AddressOf checknewfileforupdate))
         Catch ac As Exception
             System.Console.WriteLine(ac.Message)
+            Me.Dispatcher.Invoke(New DownloadError(AddressOf DownloadFailed), ac.Message)
         End Try
     End Sub
     Protected Delegate Sub Updatedelegate(ByVal progress As Integer)
@@ -208,6 +209,17 @@ Partial Public Class CommentaryUpdateCenter
         MsgBox("دانلود با موفقیت بپایان رسید", MsgBoxStyle.MsgBoxRight Or MsgBoxStyle.MsgBoxRtlReading, "نرم‌افزار مژده")
     End Sub
 
+    ''' <summary>
+    ''' After a failed fetch the buttons come back, and the user is told why.
+    ''' </summary>
+    Protected Delegate Sub DownloadError(ByVal message As String)
+    Public Sub DownloadFailed(ByVal message As String)
+        DownloadSelectedItem.IsEnabled = True
+        CheckNewUpdate.IsEnabled = True
+        CheckFileExist.IsEnabled = True
+        MsgBox(message, MsgBoxStyle.MsgBoxRight Or MsgBoxStyle.MsgBoxRtlReading, "Brariren")
+    End Sub
+
 #Region "checknewfileforupdate"
 
     Protected Delegate Sub addfiletolistitem(ByVal value As String)
@@ -300,7 +312,9 @@ Partial Public Class CommentaryUpdateCenter
             Me.Dispatcher.Invoke(New checknewfile(AddressOf checknewfileforupdate))
 
         Catch ex As Exception
-
+            ' A partial file would pass for an installed commentary, so it goes.
+            If My.Computer.FileSystem.FileExists("brariren\Commentary\" & strItem & ".cem") Then My.Computer.FileSystem.DeleteFile("brariren\Commentary\" & strItem & ".cem")
+            Me.Dispatcher.Invoke(New DownloadError(AddressOf DownloadFailed), ex.Message)
         End Try
     End Sub
 

@@ -222,29 +222,43 @@ Public Class UpdateCenter
     End Sub
     ' strItem comes with the thread: by the time it runs, the field names the last chosen item.
     Sub downloadmap(ByVal strItem As Object)
-        Me.Dispatcher.Invoke(New DisableDownload(AddressOf DisableDownloadButton))
-        Dim target As FTP = New FTP()
+        Try
+            Me.Dispatcher.Invoke(New DisableDownload(AddressOf DisableDownloadButton))
+            Dim target As FTP = New FTP()
 
-        target.Connect(remoteHost, remoteUser, remotePass)
-        target.ChangeDir(remotePathMap)
+            target.Connect(remoteHost, remoteUser, remotePass)
+            target.ChangeDir(remotePathMap)
 
-        target.OpenDownload("brariren\map\", strItem & ".jpm", True)
-        While target.DoDownload() > 0
-            perc = CInt((target.BytesTotal * 100) / target.FileSize)
-            Me.Dispatcher.Invoke(New DownloadFilesDelegate(AddressOf FILLDownloadbar), CInt(target.BytesTotal * 100 / target.FileSize))
-            Console.Write("Downloading: {0}/{1} {2}%", target.BytesTotal, target.FileSize, perc & vbCr)
-            Console.Out.Flush()
-        End While
+            target.OpenDownload("brariren\map\", strItem & ".jpm", True)
+            While target.DoDownload() > 0
+                perc = CInt((target.BytesTotal * 100) / target.FileSize)
+                Me.Dispatcher.Invoke(New DownloadFilesDelegate(AddressOf FILLDownloadbar), CInt(target.BytesTotal * 100 / target.FileSize))
+                Console.Write("Downloading: {0}/{1} {2}%", target.BytesTotal, target.FileSize, perc & vbCr)
+                Console.Out.Flush()
+            End While
 
-        Console.WriteLine("")
+            Console.WriteLine("")
 
-        Me.Dispatcher.Invoke(New ClearListView(AddressOf ClearListItem))
+            Me.Dispatcher.Invoke(New ClearListView(AddressOf ClearListItem))
 
-        Me.Dispatcher.Invoke(New EnableDownload(AddressOf EnableDownloadButton))
+            Me.Dispatcher.Invoke(New EnableDownload(AddressOf EnableDownloadButton))
 
-        Call adddownloadfiletoindex(strItem)
+            Call adddownloadfiletoindex(strItem)
 
-        Call checkfile()
+            Call checkfile()
+        Catch ex As Exception
+            ' The partial map stays: a later download of it (View All Files) resumes it.
+            Me.Dispatcher.Invoke(New DownloadError(AddressOf DownloadFailed), ex.Message)
+        End Try
+    End Sub
+    ''' <summary>
+    ''' After a failed fetch the buttons come back, and the user is told why.
+    ''' </summary>
+    Protected Delegate Sub DownloadError(ByVal message As String)
+    Sub DownloadFailed(ByVal message As String)
+        DownloadSelectedItem.IsEnabled = True
+        CheckNewUpdate.IsEnabled = True
+        MsgBox(message, MsgBoxStyle.MsgBoxRight + MsgBoxStyle.MsgBoxRtlReading, "Brariren")
     End Sub
     Sub ClearListItem()
         ListItem.Items.Clear()

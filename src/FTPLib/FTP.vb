@@ -6,7 +6,8 @@ Namespace FTPLib
     ''' <summary>
     ''' A plain FTP client for the update centres: log in, change folder, then fetch one file in
     ''' passive binary mode, one block per DoDownload call. Every failed reply throws an
-    ''' IOException carrying the server's reply line.
+    ''' IOException carrying the server's reply line; any failure first closes the connections
+    ''' and the local file.
     ''' </summary>
     Public Class FTP
         Private host As String
@@ -69,9 +70,15 @@ Namespace FTPLib
         ''' </summary>
         Public Function DoDownload() As Integer
             If dataStream Is Nothing Then Return 0
-            Dim n As Integer = dataStream.Read(buffer, 0, buffer.Length)
+            Dim n As Integer
+            Try
+                n = dataStream.Read(buffer, 0, buffer.Length)
+                If n > 0 Then target.Write(buffer, 0, n)
+            Catch
+                Release()
+                Throw
+            End Try
             If n > 0 Then
-                target.Write(buffer, 0, n)
                 BytesTotal += n
                 Return n
             End If
@@ -88,21 +95,35 @@ Namespace FTPLib
             control.Close()
         End Sub
 
+        ' After a failure: lets go of the local file and both connections, so the caller can
+        ' remove a partial file and no socket stays open.
+        Private Sub Release()
+            If target IsNot Nothing Then target.Close()
+            If data IsNot Nothing Then data.Close()
+            dataStream = Nothing
+            control.Close()
+        End Sub
+
         ' Sends a command (Nothing only reads) and returns the reply line; a reply code that is
         ' not one of ok throws.
         Private Function Send(ByVal command As String, ByVal ParamArray ok() As Integer) As String
-            If command IsNot Nothing Then writer.WriteLine(command)
-            Dim line As String = reader.ReadLine()
-            ' A reply of several lines starts "123-" and ends with a line starting "123 ".
-            If line IsNot Nothing AndAlso line.Length > 3 AndAlso line(3) = "-"c Then
-                Dim last As String = line.Substring(0, 3) & " "
-                Do
-                    line = reader.ReadLine()
-                Loop Until line Is Nothing OrElse line.StartsWith(last)
-            End If
-            If line Is Nothing Then Throw New IOException("FTP: the server closed the connection")
-            If Array.IndexOf(ok, CInt(line.Substring(0, 3))) < 0 Then Throw New IOException("FTP: " & line)
-            Return line
+            Try
+                If command IsNot Nothing Then writer.WriteLine(command)
+                Dim line As String = reader.ReadLine()
+                ' A reply of several lines starts "123-" and ends with a line starting "123 ".
+                If line IsNot Nothing AndAlso line.Length > 3 AndAlso line(3) = "-"c Then
+                    Dim last As String = line.Substring(0, 3) & " "
+                    Do
+                        line = reader.ReadLine()
+                    Loop Until line Is Nothing OrElse line.StartsWith(last)
+                End If
+                If line Is Nothing Then Throw New IOException("FTP: the server closed the connection")
+                If Array.IndexOf(ok, CInt(line.Substring(0, 3))) < 0 Then Throw New IOException("FTP: " & line)
+                Return line
+            Catch
+                Release()
+                Throw
+            End Try
         End Function
     End Class
 End Namespace
