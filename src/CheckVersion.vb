@@ -17,9 +17,9 @@ Module CheckVersion
 
         Catch ex As Exception
             ' On a write failure, asks the user to turn off the user account setting and opens
-            ' that control panel page.
+            ' that control panel page; the version shown is this program's own.
             MsgBox("لطفا از کنترل پنل سیستم خود وارد بخش یوزر شوید و تنظیمات مربوط به یوزر اکانت را غیر فعال کنید" & Chr(13) & _
-                   "Current Version: " & VersionReader, vbMsgBoxRight + vbMsgBoxRtlReading, "نرم‌افزار مژده")
+                   "Current Version: " & My.Application.Info.Version.ToString, vbMsgBoxRight + vbMsgBoxRtlReading, "نرم‌افزار مژده")
             Process.Start("C:\Windows\System32\UserAccountControlSettings.exe")
         End Try
 
@@ -39,6 +39,7 @@ Public Function VersionReader() As String
     Dim reader1 As New Xml.XmlTextReader("version.xml")
     Dim dst As New DataSet
     dst.ReadXml(reader1)
+    reader1.Close()
     ' Takes the first cell of the first table as the version. An empty file throws here, because
     ' this function has no Try.
     Dim ver1 As String = dst.Tables(0).Rows(0).Item(0)
@@ -64,15 +65,15 @@ End Function
         Dim reader1 As New Xml.XmlTextReader("version.xml")
         Dim dst As New DataSet
         dst.ReadXml(reader1)
+        reader1.Close()
         Dim ver1 As String = dst.Tables(0).Rows(0).Item(0)
-        ' VersionReader is called here and twice more below. Each call shows its own message box
-        ' and may open the sites again.
-        If VersionReader() = My.Application.Info.Version.ToString Then
+        ' The version read once above serves the test and both messages.
+        If ver1 = My.Application.Info.Version.ToString Then
             MsgBox("شما از آخرین نسخه نرم‌افزار مژده استفاده می‌کنید" & Chr(13) & _
-                   "Current Version: " & VersionReader, vbMsgBoxRight + vbMsgBoxRtlReading, "نرم‌افزار مژده")
+                   "Current Version: " & ver1, vbMsgBoxRight + vbMsgBoxRtlReading, "نرم‌افزار مژده")
         Else
             MsgBox("نسخه جدید برای دانلود بر روی وب‌سایت مژده قرار داده شده است، می‌توانید دانلود کنید" & Chr(13) & Chr(13) & _
-                   "جدیدترین ویرایش نرم‌افزار:       " & VersionReader & Chr(13) & Chr(13) & _
+                   "جدیدترین ویرایش نرم‌افزار:       " & ver1 & Chr(13) & Chr(13) & _
                    "www.brariren.org", vbMsgBoxRight + vbMsgBoxRtlReading, "نرم‌افزار مژده")
             Dim SitePage As String = "http://www.brariren.net"
             Process.Start("explorer.exe", SitePage)

@@ -63,6 +63,7 @@ Public Class VersionChecker
 
         Catch ex As Exception
             Console.WriteLine(ex.Message)
+            Me.Dispatcher.Invoke(New Update(AddressOf Close))
         End Try
     End Sub
 
@@ -82,20 +83,22 @@ Public Class VersionChecker
         Try
             fillremote()
             If checkinternet.IsConnectionAvailable Then
-                If My.Computer.FileSystem.FileExists(System.AppDomain.CurrentDomain.BaseDirectory & "version.xml") = True Then
-                    My.Computer.FileSystem.DeleteFile(System.AppDomain.CurrentDomain.BaseDirectory & "version.xml")
+                ' The download goes to the working folder, where SaveVersion wrote this
+                ' program's own version: that copy must go, or the download resumes onto it.
+                If My.Computer.FileSystem.FileExists("version.xml") = True Then
+                    My.Computer.FileSystem.DeleteFile("version.xml")
                 End If
                 DownloadBar.Minimum = 0
                 DownloadBar.Maximum = 100
                 DownloadBar.Value = 50
 
 
+                ' The window stays open with its progress while the thread fetches the file; the
+                ' thread closes it when the check is done or has failed.
                 Dim thread As New Thread(AddressOf loadDB)
                 thread.SetApartmentState(ApartmentState.STA)
                 thread.IsBackground = True
                 thread.Start()
-                Threading.Thread.Sleep(3000)
-                Me.Close()
 
             Else
                 MsgBox("برقراری ارتباط با سرور‌های وب‌سایت نمونه، امکان پذیر نمی‌باشد. لطفا کانکشن اینترنت خود را بررسی کنید. در ایران وب سایت نمونه فیلتر می‌باشد، لطفا از VPN استفاده کنید و یا از طریق وب‌سایت www.downloads.example فایل‌های مورد نظر خود را دانلود کنید.", MsgBoxStyle.MsgBoxRight Or MsgBoxStyle.MsgBoxRtlReading, "نرم‌افزار نمونه")
