@@ -8,7 +8,7 @@ Module msgMessage
     Public Sub SaveMessage(ByVal subject As String, ByVal content As String, ByVal [date] As String)
         Try
             ' Overwrites any existing file with a root that holds a single Message element.
-            Dim writer As New XmlTextWriter("Message.msg", System.Text.Encoding.UTF8)
+            Dim writer As New XmlTextWriter(AppDomain.CurrentDomain.BaseDirectory & "Message.msg", System.Text.Encoding.UTF8)
             writer.WriteStartDocument(True)
             writer.Formatting = Formatting.Indented
             writer.Indentation = 2
@@ -19,6 +19,8 @@ Module msgMessage
             writer.Close()
 
         Catch ex As Exception
+            ' The caller must not go on to send a message that was not saved.
+            Throw
         End Try
 
 
@@ -40,11 +42,12 @@ Module msgMessage
 
     Public Sub MessageReader()
         Dim str As String
-        Dim reader1 As New Xml.XmlTextReader("Message.msg")
+        Dim reader1 As New Xml.XmlTextReader(AppDomain.CurrentDomain.BaseDirectory & "Message.msg")
         Dim dst As New DataSet
         dst.ReadXml(reader1)
+        reader1.Close()
         ' Columns are read by position, so the Subject, Content, msgDate order written by
-        ' createNode must stay. Only the first row is shown.
+        ' createNode must stay. Only the first row, the newest message, is shown.
         msgSubject1 = dst.Tables(0).Rows(0).Item(0)
         msgContent1 = dst.Tables(0).Rows(0).Item(1)
         msgDate1 = dst.Tables(0).Rows(0).Item(2)
@@ -57,15 +60,15 @@ Module msgMessage
     Public Sub AddNewMessage(ByVal subject As String, ByVal content As String, ByVal [date] As String)
         Dim mCase As XmlElement
         Dim mGrade As XmlElement
-        ' The first message creates the file. Later messages are appended under the existing root,
-        ' so older ones are kept.
-        If Not My.Computer.FileSystem.FileExists("Message.msg") Then
+        ' The first message creates the file. Later messages are put first under the existing
+        ' root, so older ones are kept after them.
+        If Not My.Computer.FileSystem.FileExists(AppDomain.CurrentDomain.BaseDirectory & "Message.msg") Then
             SaveMessage(subject, content, [date])
         Else
 
             Dim doc As New XmlDocument
             Dim caseSubject As XmlElement
-            doc.Load("Message.msg")
+            doc.Load(AppDomain.CurrentDomain.BaseDirectory & "Message.msg")
             Dim caseNode As XmlElement = doc.CreateElement("Message")
             caseSubject = doc.CreateElement("Subject")
             caseSubject.InnerText = subject
@@ -79,11 +82,10 @@ Module msgMessage
             caseNode.AppendChild(mGrade)
 
 
-            ' Appends at the end, so the newest message comes last and is not the one
-            ' MessageReader shows.
-            doc.DocumentElement.AppendChild(caseNode)
+            ' Put first, so the newest message is the one MessageReader shows.
+            doc.DocumentElement.PrependChild(caseNode)
 
-            doc.Save("Message.msg")
+            doc.Save(AppDomain.CurrentDomain.BaseDirectory & "Message.msg")
         End If
     End Sub
 
