@@ -37,31 +37,34 @@ Partial Public Class ExportNote
 
         EncryptFile.unlock(System.AppDomain.CurrentDomain.BaseDirectory & "brariren\data\Note.dat")
 
-
-        constringConection = "PROVIDER=Microsoft.Jet.OLEDB.4.0;DATA SOURCE=" & System.AppDomain.CurrentDomain.BaseDirectory & "brariren\data\Note.dat"
-        cnconections.Open(constringConection)
-        sqlstatment = " SELECT DISTINCT Book  FROM  Bible"
-        ' Cursor type 1 (keyset) makes RecordCount exact; a forward-only cursor would report -1
-        ' and the loop would never run.
-        rsfillbook.Open(sqlstatment, cnconections, 1, 3)
-
-
-        For i As Integer = 1 To rsfillbook.RecordCount
-
-            ' Books are listed by name, and Distinctnote turns the chosen names back into numbers,
-            ' so NameBook_Fa and selectbooknumber_FA must map both ways.
-            ListNote.Items.Add(BibleChapterandVerseInfo.NameBook_Fa(rsfillbook.Fields("Book").Value))
-
-            rsfillbook.MoveNext()
+        Try
+            constringConection = "PROVIDER=Microsoft.Jet.OLEDB.4.0;DATA SOURCE=" & System.AppDomain.CurrentDomain.BaseDirectory & "brariren\data\Note.dat"
+            cnconections.Open(constringConection)
+            sqlstatment = " SELECT DISTINCT Book  FROM  Bible"
+            ' Cursor type 1 (keyset) makes RecordCount exact; a forward-only cursor would report
+            ' -1 and the loop would never run.
+            rsfillbook.Open(sqlstatment, cnconections, 1, 3)
 
 
-        Next
-        rsfillbook.Close()
+            For i As Integer = 1 To rsfillbook.RecordCount
 
-        cnconections.Close()
-        ' The same unlock call made before opening the connection is made again after closing it;
-        ' every method that opens Note.dat here keeps that pairing.
-        EncryptFile.unlock(System.AppDomain.CurrentDomain.BaseDirectory & "brariren\data\Note.dat")
+                ' Books are listed by name, and Distinctnote turns the chosen names back into
+                ' numbers, so NameBook_Fa and selectbooknumber_FA must map both ways.
+                ListNote.Items.Add(BibleChapterandVerseInfo.NameBook_Fa(rsfillbook.Fields("Book").Value))
+
+                rsfillbook.MoveNext()
+
+
+            Next
+            rsfillbook.Close()
+        Catch ex As Exception
+            ' A busy or unreadable file leaves the list empty.
+        Finally
+            If cnconections.State = ADODB.ObjectStateEnum.adStateOpen Then cnconections.Close()
+            ' The same unlock call made before opening the connection is made again after closing
+            ' it, on every path; every method that opens Note.dat here keeps that pairing.
+            EncryptFile.unlock(System.AppDomain.CurrentDomain.BaseDirectory & "brariren\data\Note.dat")
+        End Try
 
 
     End Sub
@@ -168,54 +171,57 @@ Partial Public Class ExportNote
         EncryptFile.unlock(System.AppDomain.CurrentDomain.BaseDirectory & "brariren\data\Note.dat")
 
 
-        constringConection = "PROVIDER=Microsoft.Jet.OLEDB.4.0;DATA SOURCE=" & System.AppDomain.CurrentDomain.BaseDirectory & "brariren\data\Note.dat"
-        cnconections.Open(constringConection)
+        Try
+            constringConection = "PROVIDER=Microsoft.Jet.OLEDB.4.0;DATA SOURCE=" & System.AppDomain.CurrentDomain.BaseDirectory & "brariren\data\Note.dat"
+            cnconections.Open(constringConection)
 
-        constringConection = "PROVIDER=Microsoft.Jet.OLEDB.4.0;DATA SOURCE=" & path
-        cnconlocall.Open(constringConection)
-
-
-        For Each selecteditems As Object In ListNote.SelectedItems
-
-            Dim selitm As String = TryCast(selecteditems, String)
-
-            ' The book number goes into the SQL unquoted, so selectbooknumber_FA must return a
-            ' number.
-            sqlstatment = " SELECT *   FROM  Bible where ( Book =" & BibleChapterandVerseInfo.selectbooknumber_FA(Trim(selitm)) & ")"
-            rscopyfromlocall.Open(sqlstatment, cnconections, 1, 3)
+            constringConection = "PROVIDER=Microsoft.Jet.OLEDB.4.0;DATA SOURCE=" & path
+            cnconlocall.Open(constringConection)
 
 
-            sqlstatment = " SELECT *  FROM  Bible  "
+            For Each selecteditems As Object In ListNote.SelectedItems
 
-            ' Reopened for each book; AddNew appends, so notes from earlier books stay.
-            rscopytolocal.Open(sqlstatment, cnconlocall, 1, 3)
+                Dim selitm As String = TryCast(selecteditems, String)
 
-            For i As Integer = 1 To rscopyfromlocall.RecordCount
+                ' The book number goes into the SQL unquoted, so selectbooknumber_FA must return a
+                ' number.
+                sqlstatment = " SELECT *   FROM  Bible where ( Book =" & BibleChapterandVerseInfo.selectbooknumber_FA(Trim(selitm)) & ")"
+                rscopyfromlocall.Open(sqlstatment, cnconections, 1, 3)
 
 
-                rscopytolocal.AddNew()
+                sqlstatment = " SELECT *  FROM  Bible  "
 
-                ' Only these four columns are copied; any other column in a new row keeps its
-                ' default.
-                rscopytolocal.Fields("Book").Value = rscopyfromlocall.Fields("Book").Value
-                rscopytolocal.Fields("Chapter").Value = rscopyfromlocall.Fields("Chapter").Value
-                rscopytolocal.Fields("Verse").Value = rscopyfromlocall.Fields("Verse").Value
-                rscopytolocal.Fields("Note").Value = rscopyfromlocall.Fields("Note").Value
-                rscopytolocal.Update()
+                ' Reopened for each book; AddNew appends, so notes from earlier books stay.
+                rscopytolocal.Open(sqlstatment, cnconlocall, 1, 3)
 
-                rscopyfromlocall.MoveNext()
+                For i As Integer = 1 To rscopyfromlocall.RecordCount
+
+
+                    rscopytolocal.AddNew()
+
+                    ' Only these four columns are copied; any other column in a new row keeps its
+                    ' default.
+                    rscopytolocal.Fields("Book").Value = rscopyfromlocall.Fields("Book").Value
+                    rscopytolocal.Fields("Chapter").Value = rscopyfromlocall.Fields("Chapter").Value
+                    rscopytolocal.Fields("Verse").Value = rscopyfromlocall.Fields("Verse").Value
+                    rscopytolocal.Fields("Note").Value = rscopyfromlocall.Fields("Note").Value
+                    rscopytolocal.Update()
+
+                    rscopyfromlocall.MoveNext()
+
+
+                Next
+                rscopyfromlocall.Close()
+                rscopytolocal.Close()
 
 
             Next
-            rscopyfromlocall.Close()
-            rscopytolocal.Close()
-
-
-        Next
-
-        cnconections.Close()
-        cnconlocall.Close()
-        EncryptFile.unlock(System.AppDomain.CurrentDomain.BaseDirectory & "brariren\data\Note.dat")
+        Finally
+            ' Closed and scrambled again on every path, as ReadExportNote does.
+            If cnconections.State = ADODB.ObjectStateEnum.adStateOpen Then cnconections.Close()
+            If cnconlocall.State = ADODB.ObjectStateEnum.adStateOpen Then cnconlocall.Close()
+            EncryptFile.unlock(System.AppDomain.CurrentDomain.BaseDirectory & "brariren\data\Note.dat")
+        End Try
 
     End Sub
 

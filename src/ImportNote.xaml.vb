@@ -27,26 +27,32 @@ Public Class ImportNote
                     Select Case msg
                         Case MsgBoxResult.Yes
                             EncryptFile.unlock(bpg.FileName)
-                            AddexpTonote(bpg.FileName, True)
-
-                            EncryptFile.unlock(bpg.FileName)
+                            Try
+                                AddexpTonote(bpg.FileName, True)
+                            Finally
+                                EncryptFile.unlock(bpg.FileName)
+                            End Try
                         Case MsgBoxResult.No
                             Exit Sub
                     End Select
                 End If
 
-                ' With neither option checked nothing is imported, yet the success message below
-                ' still appears.
+                ' One of the two options is always checked (adding is the default), so the
+                ' success message below follows an import.
                 If notReplace.IsChecked Then
                     EncryptFile.unlock(bpg.FileName)
-                    AddexpTonote(bpg.FileName, False)
-
-                    EncryptFile.unlock(bpg.FileName)
+                    Try
+                        AddexpTonote(bpg.FileName, False)
+                    Finally
+                        EncryptFile.unlock(bpg.FileName)
+                    End Try
                 End If
 
                 MsgBox("درخواست شما با موفقیت انجام شد", CType(MsgBoxStyle.MsgBoxRight + MsgBoxStyle.MsgBoxRtlReading, MsgBoxStyle), "نرم‌افزار مژده")
 
             Catch ex As Exception
+                ' The notes read before the failure stay imported; the user learns what stopped it.
+                MsgBox(ex.Message, CType(MsgBoxStyle.MsgBoxRight + MsgBoxStyle.MsgBoxRtlReading, MsgBoxStyle), "Brariren")
             End Try
         End If
         bpg.Dispose()
@@ -73,33 +79,25 @@ Public Class ImportNote
         myconnection = "PROVIDER=Microsoft.Jet.OLEDB.4.0;DATA SOURCE=" & System.AppDomain.CurrentDomain.BaseDirectory & "brariren\data\Note.dat"
         ' myconSource is the local Note.dat, which receives rows; myconDest is the chosen import
         ' file, which is read.
-        myconSource.Open(myconnection)
+        Try
+            myconSource.Open(myconnection)
 
-        myconnection = "PROVIDER=Microsoft.Jet.OLEDB.4.0;DATA SOURCE=" & path
-        myconDest.Open(myconnection)
+            myconnection = "PROVIDER=Microsoft.Jet.OLEDB.4.0;DATA SOURCE=" & path
+            myconDest.Open(myconnection)
 
-        strSQL = " SELECT *  FROM  Bible  "
-        ' A keyset cursor is needed so RecordCount gives the real row count that bounds the loop
-        ' below.
-        mysrcCommand.Open(strSQL, myconDest, ADODB.CursorTypeEnum.adOpenKeyset, ADODB.LockTypeEnum.adLockOptimistic)
+            strSQL = " SELECT *  FROM  Bible  "
+            ' A keyset cursor is needed so RecordCount gives the real row count that bounds the
+            ' loop below.
+            mysrcCommand.Open(strSQL, myconDest, ADODB.CursorTypeEnum.adOpenKeyset, ADODB.LockTypeEnum.adLockOptimistic)
 
-        For i As Integer = 1 To mysrcCommand.RecordCount
-            ' Matching is by Book and Chapter only, so the imported Verse replaces the local one;
-            ' if several local rows match, only the first is changed.
-            strSQL = " SELECT *  FROM  Bible where ( Book =" & CLng(mysrcCommand.Fields("Book").Value) & ")" & " And " & "( Chapter =" & CLng(mysrcCommand.Fields("Chapter").Value) & ")"
-            myDestCommand.Open(strSQL, myconSource, ADODB.CursorTypeEnum.adOpenKeyset, ADODB.LockTypeEnum.adLockOptimistic)
-            If myDestCommand.RecordCount = 0 Then
+            For i As Integer = 1 To mysrcCommand.RecordCount
+                ' Matching is by Book and Chapter only, so the imported Verse replaces the local
+                ' one; if several local rows match, only the first is changed.
+                strSQL = " SELECT *  FROM  Bible where ( Book =" & CLng(mysrcCommand.Fields("Book").Value) & ")" & " And " & "( Chapter =" & CLng(mysrcCommand.Fields("Chapter").Value) & ")"
+                myDestCommand.Open(strSQL, myconSource, ADODB.CursorTypeEnum.adOpenKeyset, ADODB.LockTypeEnum.adLockOptimistic)
+                If myDestCommand.RecordCount = 0 Then
 
-                myDestCommand.AddNew()
-                myDestCommand.Fields("Book").Value = mysrcCommand.Fields("Book").Value
-                myDestCommand.Fields("Chapter").Value = mysrcCommand.Fields("Chapter").Value
-                myDestCommand.Fields("Verse").Value = mysrcCommand.Fields("Verse").Value
-                myDestCommand.Fields("Note").Value = mysrcCommand.Fields("Note").Value
-
-                myDestCommand.Update()
-            Else
-                If result Then
-
+                    myDestCommand.AddNew()
                     myDestCommand.Fields("Book").Value = mysrcCommand.Fields("Book").Value
                     myDestCommand.Fields("Chapter").Value = mysrcCommand.Fields("Chapter").Value
                     myDestCommand.Fields("Verse").Value = mysrcCommand.Fields("Verse").Value
@@ -107,29 +105,41 @@ Public Class ImportNote
 
                     myDestCommand.Update()
                 Else
+                    If result Then
 
-                    myDestCommand.Fields("Book").Value = mysrcCommand.Fields("Book").Value
-                    myDestCommand.Fields("Chapter").Value = mysrcCommand.Fields("Chapter").Value
-                    myDestCommand.Fields("Verse").Value = mysrcCommand.Fields("Verse").Value
-                    ' Local "A" and imported "B" become "A", CR, ten dashes, CR, "B".
-                    myDestCommand.Fields("Note").Value = myDestCommand.Fields("Note").Value + vbCr + "----------" + vbCr + mysrcCommand.Fields("Note").Value
+                        myDestCommand.Fields("Book").Value = mysrcCommand.Fields("Book").Value
+                        myDestCommand.Fields("Chapter").Value = mysrcCommand.Fields("Chapter").Value
+                        myDestCommand.Fields("Verse").Value = mysrcCommand.Fields("Verse").Value
+                        myDestCommand.Fields("Note").Value = mysrcCommand.Fields("Note").Value
 
-                    myDestCommand.Update()
+                        myDestCommand.Update()
+                    Else
+
+                        myDestCommand.Fields("Book").Value = mysrcCommand.Fields("Book").Value
+                        myDestCommand.Fields("Chapter").Value = mysrcCommand.Fields("Chapter").Value
+                        myDestCommand.Fields("Verse").Value = mysrcCommand.Fields("Verse").Value
+                        ' Local "A" and imported "B" become "A", CR, ten dashes, CR, "B".
+                        myDestCommand.Fields("Note").Value = myDestCommand.Fields("Note").Value + vbCr + "----------" + vbCr + mysrcCommand.Fields("Note").Value
+
+                        myDestCommand.Update()
+                    End If
                 End If
-            End If
-            mysrcCommand.MoveNext()
-            ' The recordset must be closed before it is reopened with the next chapter's query.
-            myDestCommand.Close()
+                mysrcCommand.MoveNext()
+                ' The recordset must be closed before it is reopened with the next chapter's query.
+                myDestCommand.Close()
 
-        Next
-        mysrcCommand.Close()
+            Next
+            mysrcCommand.Close()
+        Finally
+            ' Both files are closed and Note.dat is scrambled again even when the import fails;
+            ' the caller scrambles the import file again and reports the error.
+            If myconSource.State = ADODB.ObjectStateEnum.adStateOpen Then myconSource.Close()
 
-        myconSource.Close()
-
-        myconDest.Close()
+            If myconDest.State = ADODB.ObjectStateEnum.adStateOpen Then myconDest.Close()
 
 
-        EncryptFile.unlock(System.AppDomain.CurrentDomain.BaseDirectory & "brariren\data\Note.dat")
+            EncryptFile.unlock(System.AppDomain.CurrentDomain.BaseDirectory & "brariren\data\Note.dat")
+        End Try
 
     End Sub
 End Class

@@ -1,8 +1,8 @@
 Public Module Note
     Public Sub SaveNote(ByVal str As String)
+        Dim AdoCon As New ADODB.Connection
         Try
 
-            Dim AdoCon As New ADODB.Connection
             Dim ConPath As String
             Dim adorecset As New ADODB.Recordset
             Dim strsql As String = String.Empty
@@ -38,17 +38,18 @@ Public Module Note
             AdoCon.Close()
             EncryptFile.unlock(AppDomain.CurrentDomain.BaseDirectory & "brariren\" & CheckFolderandFile.folderpath(1) & "\Note.dat")
         Catch ex As Exception
-            ' Re-applies the XOR so a failure after the file was opened does not leave it
-            ' readable.
+            ' Closes the file and re-applies the XOR so a failure after the file was opened does
+            ' not leave it held or readable.
+            If AdoCon.State = ADODB.ObjectStateEnum.adStateOpen Then AdoCon.Close()
             EncryptFile.unlock(AppDomain.CurrentDomain.BaseDirectory & "brariren\" & CheckFolderandFile.folderpath(1) & "\Note.dat")
         End Try
 
 
     End Sub
     Public Sub deletenote()
+        Dim AdoCon As New ADODB.Connection
         Try
 
-            Dim AdoCon As New ADODB.Connection
             Dim ConPath As String
             Dim adorecset As New ADODB.Recordset
             Dim strsql As String = String.Empty
@@ -62,6 +63,7 @@ Public Module Note
             AdoCon.Close()
             EncryptFile.unlock(AppDomain.CurrentDomain.BaseDirectory & "brariren\" & CheckFolderandFile.folderpath(1) & "\Note.dat")
         Catch ex As Exception
+            If AdoCon.State = ADODB.ObjectStateEnum.adStateOpen Then AdoCon.Close()
             EncryptFile.unlock(AppDomain.CurrentDomain.BaseDirectory & "brariren\" & CheckFolderandFile.folderpath(1) & "\Note.dat")
         End Try
 
@@ -69,11 +71,11 @@ Public Module Note
     End Sub
     Public Function LoadNote() As String
         LoadNote = ""
+        Dim AdoCon As New ADODB.Connection
         Try
-            ' Returns "" when the chapter has no note and on any error, so callers cannot tell the
-            ' two apart.
+            ' Returns "" when the chapter has no note, when the note is empty (null) and on any
+            ' error, so callers cannot tell these apart.
             LoadNote = ""
-            Dim AdoCon As New ADODB.Connection
             Dim ConPath As String
             Dim adorecset As New ADODB.Recordset
             Dim strsql As String = String.Empty
@@ -93,7 +95,9 @@ Public Module Note
             AdoCon.Close()
             EncryptFile.unlock(AppDomain.CurrentDomain.BaseDirectory & "brariren\" & CheckFolderandFile.folderpath(1) & "\Note.dat")
         Catch ex As Exception
-
+            ' As in SaveNote: the file is closed and scrambled again.
+            If AdoCon.State = ADODB.ObjectStateEnum.adStateOpen Then AdoCon.Close()
+            EncryptFile.unlock(AppDomain.CurrentDomain.BaseDirectory & "brariren\" & CheckFolderandFile.folderpath(1) & "\Note.dat")
         End Try
     End Function
 End Module

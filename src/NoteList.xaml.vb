@@ -26,21 +26,27 @@ Public Class NoteList
         ' every path in this class that opens Note.dat, including each Catch block, makes both
         ' calls.
         EncryptFile.unlock(AppDomain.CurrentDomain.BaseDirectory + "brariren\data\Note.dat")
-        myopen = "PROVIDER=Microsoft.Jet.OLEDB.4.0;DATA SOURCE=" & AppDomain.CurrentDomain.BaseDirectory & "brariren\data\Note.dat"
-        Connection.Open(myopen)
-        SqlExportReadFiled = " SELECT DISTINCT Book  FROM  Bible"
-        ReadFieldValue.Open(SqlExportReadFiled, Connection, ADODB.CursorTypeEnum.adOpenKeyset, ADODB.LockTypeEnum.adLockOptimistic)
-        ' The keyset cursor is what makes RecordCount a real row count; a forward-only cursor
-        ' would not give one, and this loop would not run.
-        For count As Integer = 1 To ReadFieldValue.RecordCount
-            ' Books are stored as numbers and shown by their Persian name;
-            ' NoteBook_SelectionChanged maps the name back with selectbooknumber_FA.
-            NoteBook.Items.Add(BibleChapterandVerseInfo.NameBook_Fa(CInt(ReadFieldValue.Fields("Book").Value)))
-            ReadFieldValue.MoveNext()
-        Next
-        ReadFieldValue.Close()
-        Connection.Close()
-        EncryptFile.unlock(AppDomain.CurrentDomain.BaseDirectory + "brariren\data\Note.dat")
+        Try
+            myopen = "PROVIDER=Microsoft.Jet.OLEDB.4.0;DATA SOURCE=" & AppDomain.CurrentDomain.BaseDirectory & "brariren\data\Note.dat"
+            Connection.Open(myopen)
+            SqlExportReadFiled = " SELECT DISTINCT Book  FROM  Bible"
+            ReadFieldValue.Open(SqlExportReadFiled, Connection, ADODB.CursorTypeEnum.adOpenKeyset, ADODB.LockTypeEnum.adLockOptimistic)
+            ' The keyset cursor is what makes RecordCount a real row count; a forward-only cursor
+            ' would not give one, and this loop would not run.
+            For count As Integer = 1 To ReadFieldValue.RecordCount
+                ' Books are stored as numbers and shown by their Persian name;
+                ' NoteBook_SelectionChanged maps the name back with selectbooknumber_FA.
+                NoteBook.Items.Add(BibleChapterandVerseInfo.NameBook_Fa(CInt(ReadFieldValue.Fields("Book").Value)))
+                ReadFieldValue.MoveNext()
+            Next
+            ReadFieldValue.Close()
+            Connection.Close()
+            EncryptFile.unlock(AppDomain.CurrentDomain.BaseDirectory + "brariren\data\Note.dat")
+        Catch ex As Exception
+            ' An unreadable file leaves the list empty; it is closed and scrambled again.
+            If Connection.State = ADODB.ObjectStateEnum.adStateOpen Then Connection.Close()
+            EncryptFile.unlock(AppDomain.CurrentDomain.BaseDirectory + "brariren\data\Note.dat")
+        End Try
     End Sub
     Private Sub NoteBook_SelectionChanged(sender As System.Object, e As Controls.SelectionChangedEventArgs) Handles NoteBook.SelectionChanged
         AddNoteChapter(BibleChapterandVerseInfo.selectbooknumber_FA(NoteBook.SelectedItem))

@@ -61,6 +61,12 @@ Public Class NoteTests
                 Assert.Equal("", Note.LoadNote())
                 Chapter("1", "3")
                 Assert.Equal("", Note.LoadNote())
+                ' A chapter whose stored note is empty (null) reads as "" and leaves the file locked.
+                Note.SaveNote(Nothing)
+                Assert.Equal("", Note.LoadNote())
+                AssertLocked("Note.dat")
+                Chapter("43", "3")
+                Assert.Equal("God so loved", Note.LoadNote())
             End Sub)
     End Sub
 
