@@ -19,25 +19,29 @@ Module markup
         ConPath = String.Empty
         EncryptFile.unlock(AppDomain.CurrentDomain.BaseDirectory & "brariren\" & CheckFolderandFile.folderpath(1) & "\markup.dat")
         ConPath = "PROVIDER=Microsoft.Jet.OLEDB.4.0;DATA SOURCE=" & AppDomain.CurrentDomain.BaseDirectory & "brariren\" & CheckFolderandFile.folderpath(1) & "\markup.dat"
-        AdoCon.Open(ConPath)
-        ' Single quotes in action are doubled so the text stays one SQL string literal.
-        strsql = " SELECT * FROM  Overlay where ( translatetab =" & translatename & ") And ( book =" & Book & ") And ( chapter =" & chapter & ") And ( st =" & st & ") And ( en =" & en & ") And ( action ='" & Replace(action, "'", "''") & "' ) "
-        adorecset.Open(strsql, AdoCon, 1, 3)
-        ' A row is added only when all six columns match nothing, so saving the same markup twice
-        ' stores one row.
-        If adorecset.RecordCount = 0 Then
-            adorecset.AddNew()
-            adorecset.Fields("translatetab").Value = translatename
-            adorecset.Fields("book").Value = Book
-            adorecset.Fields("chapter").Value = chapter
-            adorecset.Fields("st").Value = st
-            adorecset.Fields("en").Value = en
-            adorecset.Fields("action").Value = action
-            adorecset.Update()
-        End If
-        adorecset.Close()
-        AdoCon.Close()
-        EncryptFile.unlock(AppDomain.CurrentDomain.BaseDirectory & "brariren\" & CheckFolderandFile.folderpath(1) & "\markup.dat")
+        Try
+            AdoCon.Open(ConPath)
+            ' Single quotes in action are doubled so the text stays one SQL string literal.
+            strsql = " SELECT * FROM  Overlay where ( translatetab =" & translatename & ") And ( book =" & Book & ") And ( chapter =" & chapter & ") And ( st =" & st & ") And ( en =" & en & ") And ( action ='" & Replace(action, "'", "''") & "' ) "
+            adorecset.Open(strsql, AdoCon, 1, 3)
+            ' A row is added only when all six columns match nothing, so saving the same markup
+            ' twice stores one row.
+            If adorecset.RecordCount = 0 Then
+                adorecset.AddNew()
+                adorecset.Fields("translatetab").Value = translatename
+                adorecset.Fields("book").Value = Book
+                adorecset.Fields("chapter").Value = chapter
+                adorecset.Fields("st").Value = st
+                adorecset.Fields("en").Value = en
+                adorecset.Fields("action").Value = action
+                adorecset.Update()
+            End If
+            adorecset.Close()
+        Finally
+            ' Closed and locked again even when the save fails; the error goes to the caller.
+            If AdoCon.State = ADODB.ObjectStateEnum.adStateOpen Then AdoCon.Close()
+            EncryptFile.unlock(AppDomain.CurrentDomain.BaseDirectory & "brariren\" & CheckFolderandFile.folderpath(1) & "\markup.dat")
+        End Try
 
     End Sub
     ''' <summary>
@@ -58,13 +62,16 @@ Module markup
         ConPath = String.Empty
         EncryptFile.unlock(AppDomain.CurrentDomain.BaseDirectory & "brariren\" & CheckFolderandFile.folderpath(1) & "\markup.dat")
         ConPath = "PROVIDER=Microsoft.Jet.OLEDB.4.0;DATA SOURCE=" & AppDomain.CurrentDomain.BaseDirectory & "brariren\" & CheckFolderandFile.folderpath(1) & "\markup.dat"
-        AdoCon.Open(ConPath)
-        ' Removes every markup of any action whose range lies inside st..en. For example st=3,
-        ' en=7 removes 4-6 but not 2-5.
-        strsql = " Delete * FROM  Overlay where ( translatetab =" & Val(translatename) & ") And ( book =" & Book & ") And ( chapter =" & chapter & ") And ( st >=" & st & ") And ( en <=" & en & ")"
-        adorecset.Open(strsql, AdoCon, 1, 3)
-        AdoCon.Close()
-        EncryptFile.unlock(AppDomain.CurrentDomain.BaseDirectory & "brariren\" & CheckFolderandFile.folderpath(1) & "\markup.dat")
+        Try
+            AdoCon.Open(ConPath)
+            ' Removes every markup of any action whose range lies inside st..en. For example st=3,
+            ' en=7 removes 4-6 but not 2-5.
+            strsql = " Delete * FROM  Overlay where ( translatetab =" & Val(translatename) & ") And ( book =" & Book & ") And ( chapter =" & chapter & ") And ( st >=" & st & ") And ( en <=" & en & ")"
+            adorecset.Open(strsql, AdoCon, 1, 3)
+        Finally
+            If AdoCon.State = ADODB.ObjectStateEnum.adStateOpen Then AdoCon.Close()
+            EncryptFile.unlock(AppDomain.CurrentDomain.BaseDirectory & "brariren\" & CheckFolderandFile.folderpath(1) & "\markup.dat")
+        End Try
 
     End Sub
 End Module

@@ -96,6 +96,12 @@ Public Class ReadingTests
             Assert.Equal(New Object() {43, 3, 16}, {rs.Fields("book").Value, rs.Fields("chapter").Value, rs.Fields("Verse").Value})
             cn.Close()
             EncryptFile.unlock(markup)
+
+            ' A file with no Recent table: the save fails and the file is left locked.
+            MakeDb(markup, "CREATE TABLE Overlay (translatetab INTEGER, book INTEGER, chapter INTEGER, st INTEGER, en INTEGER, action TEXT)")
+            Dim locked As Byte() = File.ReadAllBytes(markup)
+            Assert.ThrowsAny(Of Exception)(Sub() RecentBook.SaveRecent())
+            Assert.Equal(locked, File.ReadAllBytes(markup))
         Finally
             File.WriteAllBytes(markup, shipped)
         End Try
