@@ -31,9 +31,9 @@ Partial Public Class BookIntrudoctionWindow
 
     Private Sub GiveIntro()
 
+        Dim cn As New ADODB.ConnectionClass
         Try
 
-            Dim cn As New ADODB.ConnectionClass
             Dim rs As New ADODB.RecordsetClass
 
             Dim SQLStr As String = String.Empty
@@ -86,7 +86,8 @@ Partial Public Class BookIntrudoctionWindow
 
 
         Catch ex As Exception
-            ' Errors are swallowed without any message.
+            ' Errors are swallowed without any message; the file is closed and locked again.
+            If cn.State = ADODB.ObjectStateEnum.adStateOpen Then cn.Close()
             Dim dataFile As String = AppDomain.CurrentDomain.BaseDirectory + "brariren\data\Persian-BibleBookintroduction.dat"
             EncryptFile.unlock(dataFile)
         End Try

@@ -169,8 +169,8 @@ Partial Public Class Bookmark
         filldata()
     End Sub
     Sub MaxVersefinder()
+        Dim Conn As New ADODB.Connection
         Try
-            Dim Conn As New ADODB.Connection
             Dim rs As New ADODB.Recordset
             Dim SqlQUE As String = String.Empty
 
@@ -198,8 +198,8 @@ Partial Public Class Bookmark
 
             End If
             MaxChapter = BibleChapterandVerseInfo.CounterBob(boknumber)
-            ' CInt throws on non-numeric chapter text. The Catch then runs, MaxChapter already
-            ' holds the new book's value, and Maxverse keeps its old one.
+            ' CInt throws on non-numeric chapter text. The Catch then runs and closes the file,
+            ' MaxChapter already holds the new book's value, and Maxverse keeps its old one.
             SqlQUE = " SELECT *  FROM  Bible where ( Book = " & boknumber & ") and  ( Chapter = " & CInt(Trim(Chapter.Text)) & ")  "
             rs.Open(SqlQUE, Conn, 1, 3)
             ' One row per verse, so the row count of the chapter is its highest verse number.
@@ -211,6 +211,7 @@ Partial Public Class Bookmark
             Conn.Close()
             EncryptFile.unlock(AppDomain.CurrentDomain.BaseDirectory & "brariren\" & CheckFolderandFile.folderpath(0) & "\" & CheckFolderandFile.biblefilename(sel - 1).FileName)
         Catch ex As Exception
+            If Conn.State = ADODB.ObjectStateEnum.adStateOpen Then Conn.Close()
             Dim sel As Byte
             If Translatelist.SelectedIndex = 0 Then
                 sel = 1

@@ -136,9 +136,9 @@ Partial Public Class Main
     End Sub
     Public Sub parallelVerse()
         Dim index As Byte
+        Dim cn As New ADODB.Connection
         Try
             fdRef(1).Blocks.Clear()
-            Dim cn As New ADODB.Connection
             Dim rs As New ADODB.Recordset
             Dim ss As String = String.Empty
             Dim DBpath As String = String.Empty
@@ -193,6 +193,7 @@ Partial Public Class Main
             Next
 
         Catch ex As Exception
+            If cn.State = ADODB.ObjectStateEnum.adStateOpen Then cn.Close()
             EncryptFile.unlock(AppDomain.CurrentDomain.BaseDirectory & "brariren\" & CheckFolderandFile.folderpath(0) & "\" & CheckFolderandFile.biblefilename(index).FileName)
         End Try
 

@@ -17,10 +17,10 @@ Partial Public Class Main
 Public Sub Search()
         Dim ChangeScripture As Boolean
         Dim cc As Byte
+        Dim mycon As ADODB.Connection = New ADODB.Connection()
         Try
             searchcount = 0
             Dim currenttab As Byte = If(TabDocReader.tabcount = 0, 1, TabDocReader.tabcount)
-            Dim mycon As ADODB.Connection = New ADODB.Connection()
             Dim connetionstring As String
             Dim myrs As ADODB.Recordset = New Recordset()
             Dim sqlsearch As String = String.Empty
@@ -247,6 +247,7 @@ Public Sub Search()
             ' searchcount was reset at the start, so a failure before the loop shows 0, and one
             ' inside it shows the rows read so far.
             SearchResults.Dispatcher.BeginInvoke(DispatcherPriority.Normal, New Nextdelegate(AddressOf CheckNextNumber))
+            If mycon.State = ObjectStateEnum.adStateOpen Then mycon.Close()
             Dim currenttab1 As Byte = If(TabDocReader.tabcount = 0, 1, TabDocReader.tabcount)
             EncryptFile.unlock(System.AppDomain.CurrentDomain.BaseDirectory & "brariren\" & CheckFolderandFile.folderpath(0) & "\" & CheckFolderandFile.biblefilename(Tarjome.SelectedIndex).FileName)
 

@@ -25,6 +25,7 @@ Partial Public Class Main
     End Sub
 
     Sub addcommentarytext(ByVal idx As Integer)
+        Dim conn As New ADODB.Connection
         Try
             comentarynote.FlowDirection = FlowDirection.RightToLeft
             If CheckFolderandFile.Commentaryfilename(idx).lan = "r" Then
@@ -36,7 +37,6 @@ Partial Public Class Main
 
             comentarynote.Blocks.Clear()
 
-            Dim conn As New ADODB.Connection
             Dim rs As New ADODB.Recordset
             Dim dbprovider As String = String.Empty
             Dim sql As String
@@ -91,6 +91,7 @@ Partial Public Class Main
 
 
         Catch ex As Exception
+            If conn.State = ADODB.ObjectStateEnum.adStateOpen Then conn.Close()
             EncryptFile.unlock(AppDomain.CurrentDomain.BaseDirectory & "brariren\" & CheckFolderandFile.folderpath(7) & "\" & CheckFolderandFile.Commentaryfilename(idx).FileName)
             Exit Sub
 

@@ -388,11 +388,11 @@ Partial Public Class Main
     ''' </summary>
     Public Sub LoadMarkup(translatename As String, Book As Integer, chapter As Integer)
 
+        Dim objConn As ADODB.Connection = New ADODB.Connection
         Try
             st = 0
             en = 0
 
-            Dim objConn As ADODB.Connection = New ADODB.Connection
             Dim objRS As ADODB.Recordset = New ADODB.Recordset
             Dim strSQL As String = String.Empty
             Dim connStr As String = String.Empty
@@ -460,6 +460,7 @@ Partial Public Class Main
             unlock(AppDomain.CurrentDomain.BaseDirectory & "brariren\" & folderpath(1) & "\markup.dat")
 
         Catch ex As Exception
+            If objConn.State = ADODB.ObjectStateEnum.adStateOpen Then objConn.Close()
             unlock(AppDomain.CurrentDomain.BaseDirectory & "brariren\" & folderpath(1) & "\markup.dat")
         End Try
 

@@ -32,9 +32,12 @@ Partial Public Class Main
                 FastAccessVerse.Focus()
                 Exit Sub
             End If
+            Dim biblecon As New ADODB.Connection
+            ' True only between the two unlock calls, so the Catch locks the file again only when
+            ' it was left open.
+            Dim unlocked As Boolean = False
             Try
 
-                Dim biblecon As New ADODB.Connection
                 Dim bibleconstring As String
                 Dim biblers As New ADODB.Recordset
                 Dim bibleselectsyntax As String = String.Empty
@@ -46,6 +49,7 @@ Partial Public Class Main
                 ' x - 1.
                 If x = 0 Then x = 1
                 EncryptFile.unlock(System.AppDomain.CurrentDomain.BaseDirectory + "brariren\" & CheckFolderandFile.folderpath(0) & "\" & CheckFolderandFile.biblefilename(x - 1).FileName)
+                unlocked = True
                 bibleconstring = "PROVIDER=Microsoft.Jet.OLEDB.4.0;DATA SOURCE=" & System.AppDomain.CurrentDomain.BaseDirectory + "brariren\" & CheckFolderandFile.folderpath(0) & "\" & CheckFolderandFile.biblefilename(x - 1).FileName
                 biblecon.Open(bibleconstring)
 
@@ -64,9 +68,10 @@ Partial Public Class Main
                 biblers.Close()
                 biblecon.Close()
 
-                ' Unlock is called here and in the Catch, so the file gets the same call whether
-                ' the lookup succeeds or throws.
+                ' Unlock is called here, or in the Catch when the lookup throws before this line,
+                ' so the file gets its second call once.
                 EncryptFile.unlock(System.AppDomain.CurrentDomain.BaseDirectory + "brariren\" & CheckFolderandFile.folderpath(0) & "\" & CheckFolderandFile.biblefilename(x - 1).FileName)
+                unlocked = False
                 If Not no2 = 0 Then
                     BibleChapterandVerseInfo.Booknumber = booknumber
                     ' Chapter and verse are stored as typed, and both parsed as integers above.
@@ -83,9 +88,10 @@ Partial Public Class Main
                     Addreferenceforfiesttime()
                 End If
             Catch ex As Exception
+                If biblecon.State = ADODB.ObjectStateEnum.adStateOpen Then biblecon.Close()
                 Dim x As Byte = TabDocReader.giveTab
                 If x = 0 Then x = 1
-                EncryptFile.unlock(System.AppDomain.CurrentDomain.BaseDirectory + "brariren\" & CheckFolderandFile.folderpath(0) & "\" & CheckFolderandFile.biblefilename(x - 1).FileName)
+                If unlocked Then EncryptFile.unlock(System.AppDomain.CurrentDomain.BaseDirectory + "brariren\" & CheckFolderandFile.folderpath(0) & "\" & CheckFolderandFile.biblefilename(x - 1).FileName)
             End Try
             ' Focus returns to the chapter box after every Enter, whether the verse was found or
             ' not.

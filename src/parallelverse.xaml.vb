@@ -176,9 +176,9 @@ Dim MaxChapter As Byte
         filldata()
     End Sub
     Sub MaxVersefinder()
+        Dim cnn As New Connection()
         Try
             Dim sqlprovider As String
-            Dim cnn As New Connection()
             Dim rs As New Recordset
             Dim strSQL As String = String.Empty
             Dim bookname As String
@@ -207,8 +207,8 @@ Dim MaxChapter As Byte
             End If
             MaxChapter = BibleChapterandVerseInfo.CounterBob(booknumber)
             ' If Chapter is empty or not a number, CInt raises here after MaxChapter has already
-            ' been updated. Maxverse then keeps its previous value, and the Catch runs the closing
-            ' unlock.
+            ' been updated. Maxverse then keeps its previous value, and the Catch closes the file
+            ' and runs the closing unlock.
             strSQL = " SELECT *  FROM  Bible where ( Book = " & booknumber & ") and  ( Chapter = " & CInt(Trim(Chapter.Text)) & ")  "
             rs.Open(strSQL, cnn, CursorTypeEnum.adOpenKeyset, LockTypeEnum.adLockOptimistic)
             ' There is one row per verse, so the row count is the last verse number. A count above
@@ -221,6 +221,7 @@ Dim MaxChapter As Byte
 
             ' ....end reading file........
         Catch ex As Exception
+            If cnn.State = ObjectStateEnum.adStateOpen Then cnn.Close()
             ' The Try's local is out of scope here, so the number is worked out again to unlock
             ' the same file.
             Dim Translatenumber As Byte
