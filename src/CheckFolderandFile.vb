@@ -289,19 +289,43 @@ End Module
                         Exit For
                     End If
                 Next
-                ' Only the verse numbers of the two ends form the range, and book and chapter come
-                ' from the end reference. For example, "Gen.1.1-Gen.1.5" adds five rows with
-                ' verses 1 to 5.
-                For j = s2(2) To s3(2)
-                    rs.AddNew()
-                    rs.Fields("srcBook").Value = s1(0)
-                    rs.Fields("srcChapter").Value = s1(1)
-                    rs.Fields("srcVerse").Value = s1(2)
-                    rs.Fields("crfBook").Value = s3(0)
-                    rs.Fields("crfChapter").Value = s3(1)
-                    rs.Fields("crfVerse").Value = j
-                    rs.Update()
-                Next
+                ' Within one chapter the verse numbers of the two ends form the range. For
+                ' example, "Gen.1.1-Gen.1.5" adds five rows with verses 1 to 5.
+                If s2(0) = s3(0) And s2(1) = s3(1) Then
+                    For j = s2(2) To s3(2)
+                        rs.AddNew()
+                        rs.Fields("srcBook").Value = s1(0)
+                        rs.Fields("srcChapter").Value = s1(1)
+                        rs.Fields("srcVerse").Value = s1(2)
+                        rs.Fields("crfBook").Value = s3(0)
+                        rs.Fields("crfChapter").Value = s3(1)
+                        rs.Fields("crfVerse").Value = j
+                        rs.Update()
+                    Next
+                Else
+                    ' A range over chapters takes its verses, in order, from the file's Bible
+                    ' table: "Gen.1.30-Gen.2.2" gives 1:30, 1:31, 2:1 and 2:2.
+                    Dim cmd As New ADODB.Command
+                    Dim verses As New ADODB.Recordset
+                    cmd.ActiveConnection = conCRF
+                    cmd.CommandText = " SELECT book, chapter, verse FROM Bible where ( book * 1000000 + chapter * 1000 + verse between ? And ? ) order by book, chapter, verse "
+                    For Each value As Integer In {s2(0) * 1000000 + s2(1) * 1000 + s2(2), s3(0) * 1000000 + s3(1) * 1000 + s3(2)}
+                        cmd.Parameters.Append(cmd.CreateParameter("", DataTypeEnum.adInteger, ParameterDirectionEnum.adParamInput, 4, value))
+                    Next
+                    verses.Open(cmd, , CursorTypeEnum.adOpenKeyset, LockTypeEnum.adLockOptimistic)
+                    For v = 1 To verses.RecordCount
+                        rs.AddNew()
+                        rs.Fields("srcBook").Value = s1(0)
+                        rs.Fields("srcChapter").Value = s1(1)
+                        rs.Fields("srcVerse").Value = s1(2)
+                        rs.Fields("crfBook").Value = verses.Fields("book").Value
+                        rs.Fields("crfChapter").Value = verses.Fields("chapter").Value
+                        rs.Fields("crfVerse").Value = verses.Fields("verse").Value
+                        rs.Update()
+                        verses.MoveNext()
+                    Next
+                    verses.Close()
+                End If
             Else
 
                 s2 = trg_con.Split(".")

@@ -95,16 +95,23 @@ Public Class CommentaryTests
     End Sub
 
     <Fact>
-    Public Sub CrfConvertAddsOneRowForAVerseAndOneRowPerVerseOfARange()
+    Public Sub CrfConvertAddsOneRowForAVerseAndOneRowPerVerseOfARangeInOrOverChapters()
         BibleChapterandVerseInfo.BibleBookInfo()
         Dim file As String = Nothing
-        OpenShippedCopy(file).Close()
+        Dim cn = OpenShippedCopy(file)
+        ' The verses a range over chapters is read from.
+        For Each verse In {"1, 1, 30", "1, 1, 31", "1, 2, 1", "1, 2, 2", "1, 2, 3"}
+            Dim ins As New ADODB.Recordset
+            ins.Open("INSERT INTO Bible VALUES (" & verse & ", '')", cn)
+        Next
+        cn.Close()
         Dim conn = "PROVIDER=Microsoft.Jet.OLEDB.4.0;DATA SOURCE=" & file
 
         Assert.Equal("", CrossReferenceFunction.crfConvert("Gen.1.1", "John.1.1", conn))
         CrossReferenceFunction.crfConvert("Gen.1.1", "Ps.33.6-Ps.33.9", conn)
+        CrossReferenceFunction.crfConvert("Gen.1.1", "Gen.1.30-Gen.2.2", conn)
 
-        Dim cn As New ADODB.Connection
+        cn = New ADODB.Connection
         cn.Open(conn)
         Dim rs As New ADODB.Recordset
         rs.Open("SELECT * FROM crossreference", cn, ADODB.CursorTypeEnum.adOpenKeyset, ADODB.LockTypeEnum.adLockOptimistic)
@@ -114,7 +121,8 @@ Public Class CommentaryTests
             rs.MoveNext()
         Next
         cn.Close()
-        Assert.Equal({"1.1.1.43.1.1", "1.1.1.19.33.6", "1.1.1.19.33.7", "1.1.1.19.33.8", "1.1.1.19.33.9"}, rows)
+        Assert.Equal({"1.1.1.43.1.1", "1.1.1.19.33.6", "1.1.1.19.33.7", "1.1.1.19.33.8", "1.1.1.19.33.9",
+                      "1.1.1.1.1.30", "1.1.1.1.1.31", "1.1.1.1.2.1", "1.1.1.1.2.2"}, rows)
     End Sub
 
     <Fact>
