@@ -18,9 +18,9 @@ Public Partial Class AboutUs
 
 
 
-            ' Relative path: resolved against the current working directory, which may differ from
-            ' the program folder.
-            Dim License As String = "License agreement.rtf"
+            ' Both files are read beside the program, where Aboutus.rtf is downloaded, whatever
+            ' the working directory.
+            Dim License As String = AppDomain.CurrentDomain.BaseDirectory & "License agreement.rtf"
 
             ' A missing file raises nothing; the box stays empty.
             If File.Exists(License) Then
@@ -29,7 +29,7 @@ Public Partial Class AboutUs
                     range.Load(fs, System.Windows.DataFormats.Rtf)
                 End Using
             End If
-            Dim Main As String = "Aboutus.rtf"
+            Dim Main As String = AppDomain.CurrentDomain.BaseDirectory & "Aboutus.rtf"
 
             If File.Exists(Main) Then
                 Using fs As FileStream = New FileStream(Main, FileMode.Open, FileAccess.Read)
@@ -40,7 +40,9 @@ Public Partial Class AboutUs
             End If
 
         Catch ex As Exception
-            ' Any failure in either file closes the window, even after the licence loaded.
+            ' Any failure in either file closes the window, even after the licence loaded; the
+            ' user is told why.
+            MsgBox(ex.Message, MsgBoxStyle.MsgBoxRight Or MsgBoxStyle.MsgBoxRtlReading, "Brariren")
             Close()
         End Try
     End Sub

@@ -9,9 +9,6 @@ Module CreateParallelTableB
     Dim Mythreadparallel As Thread
     Dim MyThreadDelegate_CreateParallelTable As New System.Threading.ThreadStart(AddressOf CreateParallelTable)
 
-    Dim myNumparallelBook, myNumparallelChapter As String
-    Dim myNumparallelverse As String
-
     ''' <summary>
     ''' Every call starts a new STA background thread. IsBackground means closing the app does not
     ''' wait for it.
@@ -28,10 +25,12 @@ Module CreateParallelTableB
 
 
     ''' <summary>
-    ''' Book, chapter and verse are read once at the start, so edits made during a run do not change
-    ''' what that run prints.
+    ''' Book, chapter and verse are read once at the start into this run's own variables, so edits
+    ''' or another run started meanwhile do not change what this run prints.
     ''' </summary>
     Private Sub CreateParallelTable()
+        Dim myNumparallelBook, myNumparallelChapter As String
+        Dim myNumparallelverse As String
         Try
             Dim Textparallel1ans, Textparallel1rank, Textparallel1namebook, Textparallel1verse, Textparallel1chapter, par1namebook As String
 

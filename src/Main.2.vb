@@ -26,6 +26,8 @@ Partial Public Class Main
             Dim modifiedParagraph As String
 
             fullParagraph = GetTextFromParagraph(paragr3)
+            ' The paragraph is rebuilt from its text below, so its old runs go first.
+            paragr3.Inlines.Clear()
 
             If String.IsNullOrEmpty(strnghighligh.ToString) Then
                 paragr3.Inlines.Add(New Run With {.Text = fullParagraph, .Foreground = New System.Windows.Media.SolidColorBrush(Colors.Black)})
@@ -242,7 +244,7 @@ Partial Public Class Main
             BookTree.PathSeparator = "|"
             BookTree.ExpandItemByPath(path)
             BookTree.GetItemByPath(path, "|")
-            BookTree.Items.MoveCurrentTo(BibleChapterandVerseInfo.Booknumber - 1)
+            BookTree.Items.MoveCurrentToPosition(BibleChapterandVerseInfo.Booknumber - 1)
             BookTree.SelectedItem = BookTree.GetItemByPath(path)
             ' Added only after the startup selection, so that selection does not run Selected.
             AddHandler BookTree.SelectionChanged, AddressOf Selected

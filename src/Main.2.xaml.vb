@@ -115,7 +115,9 @@ Partial Public Class Main
             ' subject shows it once.
             If myrst.Fields("Subject").Value.ToString = Nothing Then
             Else
-                If Checksubject <> myrst.Fields("subject").Value.ToString Then
+                ' Compared in the form kept below (trimmed, "\n" replaced), so a subject shared
+                ' by several verses is shown once.
+                If Checksubject <> Replace(Trim(myrst.Fields("subject").Value), "\n", " ") Then
                     Checksubject = Trim(myrst.Fields("subject").Value)
                     ' VB does not interpret escapes, so this replaces the literal two characters
                     ' backslash and n.

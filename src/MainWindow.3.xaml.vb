@@ -344,8 +344,9 @@ Partial Public Class Main
     End Sub
     ''' <summary>
     ''' Restore expects a "Backup" subfolder inside the chosen folder, so pick the folder chosen
-    ''' when backing up, not the Backup folder itself. Files already in the app's Brariren folder are
-    ''' overwritten, and files found only there are kept.
+    ''' when backing up, not the Backup folder itself; another folder gets a message and restores
+    ''' nothing. Files already in the app's Brariren folder are overwritten, and files found only
+    ''' there are kept.
     ''' </summary>
     Private Sub Restorecopyfolder()
         ' The target folder is created first, so the restore works on an install whose data folder
@@ -354,8 +355,12 @@ Partial Public Class Main
             My.Computer.FileSystem.CreateDirectory(AppDomain.CurrentDomain.BaseDirectory + "Brariren")
         End If
 
-        My.Computer.FileSystem.CopyDirectory(pathRestore & "\" & "Backup", AppDomain.CurrentDomain.BaseDirectory + "Brariren", True)
-        MsgBox(" بازگرداندن فایل‌ها بپایان رسید", MsgBoxStyle.MsgBoxRight Or MsgBoxStyle.MsgBoxRtlReading, "نرم‌افزار مژده")
+        Try
+            My.Computer.FileSystem.CopyDirectory(pathRestore & "\" & "Backup", AppDomain.CurrentDomain.BaseDirectory + "Brariren", True)
+            MsgBox(" بازگرداندن فایل‌ها بپایان رسید", MsgBoxStyle.MsgBoxRight Or MsgBoxStyle.MsgBoxRtlReading, "نرم‌افزار مژده")
+        Catch ex As Exception
+            MsgBox(ex.Message, MsgBoxStyle.MsgBoxRight Or MsgBoxStyle.MsgBoxRtlReading, "Brariren")
+        End Try
     End Sub
 
     Private Sub Comentarytext_LostFocus(ByVal sender As System.Object, ByVal e As System.Windows.RoutedEventArgs) Handles Comentarytext.LostFocus
@@ -532,6 +537,7 @@ Partial Public Class Main
                     EncryptFile.unlock(filecopt)
                     constr = "PROVIDER=Microsoft.Jet.OLEDB.4.0;DATA SOURCE=" + filecopt
                     connection.Open(constr)
+                    connection.Close()
 
                     ' The copied file gets unlock a second time after the test open, as it does in
                     ' the failure branch below.

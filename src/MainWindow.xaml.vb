@@ -252,7 +252,7 @@ Partial Public Class Main
                 .Header = "بررسی یک آیه در ترجمه‌ها مختلف"
                 .ContextMenuTemplate = Nothing
                 .CanUserClose = "False"
-                Me.FontSize = 14
+                .FontSize = 14
                 .Tag = 0
             End With
             fdrRef(1).Document = fdRef(1)

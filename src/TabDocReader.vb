@@ -715,7 +715,7 @@ Public Class TabDocReader
       AddVerse(fd(tabNumber - 1))
       Addreferenceforfiesttime()
       parallelVersefirsttime()
-      LoadMarkup(sender, tabNumber - 1, BibleChapterandVerseInfo.Booknumber, BibleChapterandVerseInfo.Bookchapter)
+      LoadMarkup(MainFlowDocReader, tabNumber, BibleChapterandVerseInfo.Booknumber, BibleChapterandVerseInfo.Bookchapter)
       fd(tabNumber - 1).Focus()
       ' At this point txtNote holds what AddVerse loaded for the new chapter. Empty text deletes
       ' the stored note; anything else saves it.

@@ -438,13 +438,18 @@ Namespace My
                     Else
                         s_WindowBeingCreated = New Global.System.Collections.Hashtable
                     End If
-                    ' The type is recorded before its constructor runs. A constructor that reads
+                    ' The type is recorded while its constructor runs. A constructor that reads
                     ' its own My.Windows property therefore hits the check above instead of
-                    ' recursing through this method again.
+                    ' recursing through this method again; once the constructor is done, the type
+                    ' can be created again.
                     s_WindowBeingCreated.Add(GetType(T), Nothing)
                     ' If the constructor throws, the exception propagates and the caller's field
                     ' stays Nothing.
-                    Return New T
+                    Try
+                        Return New T
+                    Finally
+                        s_WindowBeingCreated.Remove(GetType(T))
+                    End Try
                 Else
                     Return instance
                 End If
