@@ -67,7 +67,7 @@ End Function
         dst.ReadXml(reader1)
         reader1.Close()
         Dim ver1 As String = dst.Tables(0).Rows(0).Item(0)
-        ' The version read once above serves the test and both messages.
+        ' The version read once above serves the comparison and both messages.
         If ver1 = My.Application.Info.Version.ToString Then
             MsgBox("شما از آخرین نسخه نرم‌افزار مژده استفاده می‌کنید" & Chr(13) & _
                    "Current Version: " & ver1, vbMsgBoxRight + vbMsgBoxRtlReading, "نرم‌افزار مژده")
