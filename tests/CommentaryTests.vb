@@ -29,7 +29,7 @@ Public Class CommentaryTests
     End Sub
 
     ''' <summary>
-    ''' The statement that Addreference and Addreferenceforfiesttime (Main.3.xaml.vb) build for the
+    ''' The statement that Addreference and Addreferenceforfiesttime (Main.References.vb) build for the
     ''' current place, run the same way; each row as "book:chapter:verse scripture".
     ''' </summary>
     Private Shared Function Related(ByVal cn As ADODB.Connection, ByVal book As String, ByVal chapter As String, ByVal verse As String) As List(Of String)

@@ -14,6 +14,7 @@ Imports System.Windows.Threading
 
 Imports Telerik.Windows.Controls.RibbonBar
 Imports System.Windows.Media.Animation
+Imports Telerik.Windows.Controls.RadBook.Templates
 #End Region
 Partial Public Class Main
     Inherits System.Windows.Window
@@ -51,5 +52,11 @@ Partial Public Class Main
     Protected Delegate Sub BackupDel()
     Protected Delegate Sub RestoreDel()
 #End Region
+
+    ''' <summary>
+    ''' Parameterless delegate matching showhelpbottun, passed to Dispatcher.Invoke from the
+    ''' download thread.
+    ''' </summary>
+    Public Delegate Sub DelegateVisibleHelp()
 
 End Class
