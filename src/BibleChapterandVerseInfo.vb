@@ -33,9 +33,9 @@ Module BibleChapterandVerseInfo
     ''' <summary>
     ''' Chapter count per book, indexed by book number. The values are assigned from integer
     ''' literals but stored as text, so "150" for book 19 must be converted back before doing
-    ''' arithmetic or range checks. A valid chapter for book n runs from 1 to CounterBob(n).
+    ''' arithmetic or range checks. A valid chapter for book n runs from 1 to ChapterCount(n).
     ''' </summary>
-    Public CounterBob(66) As String ' inside every book how many chapter 
+    Public ChapterCount(66) As String ' inside every book how many chapter 
     Public dbpass As String = "YOUR_DB_PASSWORD"
     ''' <summary>
     ''' Every table here is read by position, with the book number as a zero-based index. Inserting
@@ -344,72 +344,72 @@ Module BibleChapterandVerseInfo
         ' These counts sum to 1189 chapters: books 1 to 39 give 929 and books 40 to 66 give
         ' 260. Five books have a single chapter: 31, 57, 63, 64 and 65. A chapter picker built
         ' from these values offers only "1" for them.
-        CounterBob(1) = 50
-        CounterBob(2) = 40
-        CounterBob(3) = 27
-        CounterBob(4) = 36
-        CounterBob(5) = 34
-        CounterBob(6) = 24
-        CounterBob(7) = 21
-        CounterBob(8) = 4
-        CounterBob(9) = 31
-        CounterBob(10) = 24
-        CounterBob(11) = 22
-        CounterBob(12) = 25
-        CounterBob(13) = 29
-        CounterBob(14) = 36
-        CounterBob(15) = 10
-        CounterBob(16) = 13
-        CounterBob(17) = 10
-        CounterBob(18) = 42
-        CounterBob(19) = 150
-        CounterBob(20) = 31
-        CounterBob(21) = 12
-        CounterBob(22) = 8
-        CounterBob(23) = 66
-        CounterBob(24) = 52
-        CounterBob(25) = 5
-        CounterBob(26) = 48
-        CounterBob(27) = 12
-        CounterBob(28) = 14
-        CounterBob(29) = 3
-        CounterBob(30) = 9
-        CounterBob(31) = 1
-        CounterBob(32) = 4
-        CounterBob(33) = 7
-        CounterBob(34) = 3
-        CounterBob(35) = 3
-        CounterBob(36) = 3
-        CounterBob(37) = 2
-        CounterBob(38) = 14
-        CounterBob(39) = 4
-        CounterBob(40) = 28
-        CounterBob(41) = 16
-        CounterBob(42) = 24
-        CounterBob(43) = 21
-        CounterBob(44) = 28
-        CounterBob(45) = 16
-        CounterBob(46) = 16
-        CounterBob(47) = 13
-        CounterBob(48) = 6
-        CounterBob(49) = 6
-        CounterBob(50) = 4
-        CounterBob(51) = 4
-        CounterBob(52) = 5
-        CounterBob(53) = 3
-        CounterBob(54) = 6
-        CounterBob(55) = 4
-        CounterBob(56) = 3
-        CounterBob(57) = 1
-        CounterBob(58) = 13
-        CounterBob(59) = 5
-        CounterBob(60) = 5
-        CounterBob(61) = 3
-        CounterBob(62) = 5
-        CounterBob(63) = 1
-        CounterBob(64) = 1
-        CounterBob(65) = 1
-        CounterBob(66) = 22
+        ChapterCount(1) = 50
+        ChapterCount(2) = 40
+        ChapterCount(3) = 27
+        ChapterCount(4) = 36
+        ChapterCount(5) = 34
+        ChapterCount(6) = 24
+        ChapterCount(7) = 21
+        ChapterCount(8) = 4
+        ChapterCount(9) = 31
+        ChapterCount(10) = 24
+        ChapterCount(11) = 22
+        ChapterCount(12) = 25
+        ChapterCount(13) = 29
+        ChapterCount(14) = 36
+        ChapterCount(15) = 10
+        ChapterCount(16) = 13
+        ChapterCount(17) = 10
+        ChapterCount(18) = 42
+        ChapterCount(19) = 150
+        ChapterCount(20) = 31
+        ChapterCount(21) = 12
+        ChapterCount(22) = 8
+        ChapterCount(23) = 66
+        ChapterCount(24) = 52
+        ChapterCount(25) = 5
+        ChapterCount(26) = 48
+        ChapterCount(27) = 12
+        ChapterCount(28) = 14
+        ChapterCount(29) = 3
+        ChapterCount(30) = 9
+        ChapterCount(31) = 1
+        ChapterCount(32) = 4
+        ChapterCount(33) = 7
+        ChapterCount(34) = 3
+        ChapterCount(35) = 3
+        ChapterCount(36) = 3
+        ChapterCount(37) = 2
+        ChapterCount(38) = 14
+        ChapterCount(39) = 4
+        ChapterCount(40) = 28
+        ChapterCount(41) = 16
+        ChapterCount(42) = 24
+        ChapterCount(43) = 21
+        ChapterCount(44) = 28
+        ChapterCount(45) = 16
+        ChapterCount(46) = 16
+        ChapterCount(47) = 13
+        ChapterCount(48) = 6
+        ChapterCount(49) = 6
+        ChapterCount(50) = 4
+        ChapterCount(51) = 4
+        ChapterCount(52) = 5
+        ChapterCount(53) = 3
+        ChapterCount(54) = 6
+        ChapterCount(55) = 4
+        ChapterCount(56) = 3
+        ChapterCount(57) = 1
+        ChapterCount(58) = 13
+        ChapterCount(59) = 5
+        ChapterCount(60) = 5
+        ChapterCount(61) = 3
+        ChapterCount(62) = 5
+        ChapterCount(63) = 1
+        ChapterCount(64) = 1
+        ChapterCount(65) = 1
+        ChapterCount(66) = 22
 
         ' Codes are zero-padded to two digits, so book 1 is "01", not "1". Every code then has
         ' the same length, and text sorting gives the same order as book number, for example

@@ -5,7 +5,7 @@ Imports System.Net.Sockets
 Imports System.Text
 Imports System.Threading
 Public Class BibleUpdateCenter
-    Public remotePathMap As String
+    Public remotePath As String
     Public mes As String
     Public remotePort As Integer
     Public bytes As Integer
@@ -72,14 +72,14 @@ Public Class BibleUpdateCenter
     Private Sub loadDB()
         Try
             Dispatcher.Invoke(New DisableDownload(AddressOf DisableDownloadButton))
-            remotePathMap = "bible/files"
+            remotePath = "bible/files"
             remotePort = 21
             debug = False
             logined = False
             targetFileName = Nothing
             Dim ftpres As New FTPLib.FTP()
             ftpres.Connect(Variable.remoteHost, Variable.remoteUser, Variable.remotePass)
-            ftpres.ChangeDir(remotePathMap)
+            ftpres.ChangeDir(remotePath)
             perc = 0
             ftpres.OpenDownload("Brariren\bible\", "bible.idx", True)
 
@@ -129,10 +129,9 @@ Public Class BibleUpdateCenter
                 adoConn.Open(strConnection)
 
                 strsql = " SELECT * FROM  ListFile order by Namefile "
-                ' Cursor type 1 (keyset) makes RecordCount return the real row count, which the
-                ' For loop depends on. A forward-only cursor returns -1. Lock type 3 is
-                ' optimistic.
-                adoRS.Open(strsql, adoConn, 1, 3)
+                ' A keyset cursor makes RecordCount return the real row count, which the
+                ' For loop depends on. A forward-only cursor returns -1.
+                adoRS.Open(strsql, adoConn, ADODB.CursorTypeEnum.adOpenKeyset, ADODB.LockTypeEnum.adLockOptimistic)
 
                 Record = 0
 
@@ -182,7 +181,7 @@ Public Class BibleUpdateCenter
             adoConn.Open(strConnection)
 
             strsql = " SELECT * FROM  ListFile order by Namefile "
-            adoRS.Open(strsql, adoConn, 1, 3)
+            adoRS.Open(strsql, adoConn, ADODB.CursorTypeEnum.adOpenKeyset, ADODB.LockTypeEnum.adLockOptimistic)
 
 
             count = 0
@@ -247,7 +246,7 @@ Public Class BibleUpdateCenter
                     change = True
 
                     CheckFileExist.IsEnabled = False
-                    remotePathMap = "bible/files"
+                    remotePath = "bible/files"
 
                     strItem = TryCast(Items, String)
                     Dim adoConn As ADODB.Connection = New ADODB.Connection
@@ -261,7 +260,7 @@ Public Class BibleUpdateCenter
                     ' Single quotes are doubled so the list text can sit inside the SQL string
                     ' literal.
                     strsql = " SELECT * FROM  listfile where ( comment ='" & Replace(strItem, "'", "''") & "' )"
-                    adoRS.Open(strsql, adoConn, 1, 3)
+                    adoRS.Open(strsql, adoConn, ADODB.CursorTypeEnum.adOpenKeyset, ADODB.LockTypeEnum.adLockOptimistic)
                     adoRS.MoveFirst()
 
                     ' When several rows share the same comment, strItem keeps the NameFile of the
@@ -291,7 +290,7 @@ Public Class BibleUpdateCenter
                     debug = False
                     logined = False
                     targetFileName = Nothing
-                    ' downloadbible reads remotePathMap from its field, so it must be set before
+                    ' downloadbible reads remotePath from its field, so it must be set before
                     ' Start; the file name goes with the thread.
                     Dim newThread As New Thread(New ParameterizedThreadStart(AddressOf downloadbible))
                     newThread.SetApartmentState(ApartmentState.STA)
@@ -318,7 +317,7 @@ Public Class BibleUpdateCenter
             Dispatcher.Invoke(New DisableDownload(AddressOf DisableDownloadButton))
             Dim ftpres As New FTPLib.FTP()
             ftpres.Connect(Variable.remoteHost, Variable.remoteUser, Variable.remotePass)
-            ftpres.ChangeDir(remotePathMap)
+            ftpres.ChangeDir(remotePath)
             ftpres.OpenDownload("brariren\bible\", strItem & ".bem", True)
 
             While ftpres.DoDownload() > 0
@@ -381,7 +380,7 @@ Public Class BibleUpdateCenter
         strConnection = "PROVIDER=Microsoft.Jet.OLEDB.4.0;DATA SOURCE=" & AppDomain.CurrentDomain.BaseDirectory & "brariren\bible\bible.idx"
         adoConn.Open(strConnection)
         strsql = " SELECT * FROM  listfile where ( comment ='" & Replace(strItem, "'", "''") & "' )"
-        adoRS.Open(strsql, adoConn, 1, 3)
+        adoRS.Open(strsql, adoConn, ADODB.CursorTypeEnum.adOpenKeyset, ADODB.LockTypeEnum.adLockOptimistic)
         adoRS.MoveFirst()
 
         For i = 1 To adoRS.RecordCount
@@ -398,7 +397,7 @@ Public Class BibleUpdateCenter
         adoConn.Open(strConnection)
         strsql = " SELECT * FROM  listfile"
 
-        adoRS.Open(strsql, adoConn, 1, 3)
+        adoRS.Open(strsql, adoConn, ADODB.CursorTypeEnum.adOpenKeyset, ADODB.LockTypeEnum.adLockOptimistic)
 
         adoRS.AddNew()
         adoRS.Fields("NameFile").Value = idName

@@ -32,7 +32,7 @@ Partial Public Class Bookmark
         ' Single quotes are doubled so a typed apostrophe stays inside the SQL literal. For
         ' example, dan becomes LIKE '%dan%'.
         SqlQUE = " SELECT *  FROM  Info where (BookSearch  LIKE '%" & Replace(Trim(str), "'", "''") & "%' ) "
-        rs.Open(SqlQUE, Conn, 1, 3)
+        rs.Open(SqlQUE, Conn, ADODB.CursorTypeEnum.adOpenKeyset, ADODB.LockTypeEnum.adLockOptimistic)
         Dim I As Integer
         ' The cursor is not moved inside the loop, so only the first matching record's BookName
         ' ends up in the box. With no match the loop does not run and the typed text stays.
@@ -63,7 +63,7 @@ Partial Public Class Bookmark
 
         ' Trim(";") is just a semicolon, so this lists every book whose BookSearch contains one.
         SqlQUE = " SELECT *  FROM  Info where (BookSearch  LIKE '%" & Trim(";") & "%' ) "
-        rs.Open(SqlQUE, Conn, 1, 3)
+        rs.Open(SqlQUE, Conn, ADODB.CursorTypeEnum.adOpenKeyset, ADODB.LockTypeEnum.adLockOptimistic)
         Dim I As Integer
         For I = 1 To rs.RecordCount
             Bookmarktext.Items.Add(rs.Fields("BookName").Value)
@@ -109,7 +109,7 @@ Partial Public Class Bookmark
                 M_con = "PROVIDER=Microsoft.Jet.OLEDB.4.0;DATA SOURCE=" & dir & oFileInfo.ToString
                 Conn.Open(M_con)
                 SqlQUE = "SELECT * FROM info"
-                rs.Open(SqlQUE, Conn, 1, 3)
+                rs.Open(SqlQUE, Conn, ADODB.CursorTypeEnum.adOpenKeyset, ADODB.LockTypeEnum.adLockOptimistic)
                 ' One .bem file may add several names, and the list follows the order that
                 ' GetFiles returns.
                 For I = 1 To rs.RecordCount
@@ -197,13 +197,13 @@ Partial Public Class Bookmark
                 boknumber = 1
 
             End If
-            MaxChapter = BibleChapterandVerseInfo.CounterBob(boknumber)
+            MaxChapter = BibleChapterandVerseInfo.ChapterCount(boknumber)
             ' CInt throws on non-numeric chapter text. The Catch then runs and closes the file,
             ' MaxChapter already holds the new book's value, and Maxverse keeps its old one.
             SqlQUE = " SELECT *  FROM  Bible where ( Book = " & boknumber & ") and  ( Chapter = " & CInt(Trim(Chapter.Text)) & ")  "
-            rs.Open(SqlQUE, Conn, 1, 3)
+            rs.Open(SqlQUE, Conn, ADODB.CursorTypeEnum.adOpenKeyset, ADODB.LockTypeEnum.adLockOptimistic)
             ' One row per verse, so the row count of the chapter is its highest verse number.
-            ' Keyset cursor type 1 gives a real RecordCount; a forward-only cursor would report
+            ' A keyset cursor gives a real RecordCount; a forward-only cursor would report
             ' -1.
             Maxverse = rs.RecordCount
             rs.Close()
@@ -290,7 +290,7 @@ Partial Public Class Bookmark
                     ' Chapter is set to the new book's chapter count before MaxVersefinder, so the
                     ' verse count comes from that last chapter and Verse1 can land on its final
                     ' verse.
-                    Chapter.Text = BibleChapterandVerseInfo.CounterBob(Bookmarktext.SelectedIndex + 1)
+                    Chapter.Text = BibleChapterandVerseInfo.ChapterCount(Bookmarktext.SelectedIndex + 1)
                     MaxVersefinder()
                     Verse1.Text = Maxverse
                     Chapter.Text = MaxChapter

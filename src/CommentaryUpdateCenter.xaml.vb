@@ -14,7 +14,7 @@ Imports System.Net.Sockets
 Partial Public Class CommentaryUpdateCenter
     Inherits System.Windows.Window
 
-    Public remotePathMap As String
+    Public remotePath As String
     Public mes As String
     Public remotePort As Integer
     Public bytes As Integer
@@ -76,7 +76,7 @@ Partial Public Class CommentaryUpdateCenter
     Private Sub loadDB()
         Try
             Me.Dispatcher.Invoke(New DisableDownload(AddressOf DisableDownloadButton))
-            remotePathMap = "commentary/files"
+            remotePath = "commentary/files"
 
             remotePort = 21
             debug = False
@@ -84,7 +84,7 @@ Partial Public Class CommentaryUpdateCenter
             targetFileName = Nothing
             Dim client As FTPLib.FTP = New FTPLib.FTP()
             client.Connect(remoteHost, remoteUser, remotePass)
-            client.ChangeDir(remotePathMap)
+            client.ChangeDir(remotePath)
             perc = 0
             client.OpenDownload("brariren\commentary\", "commentary.idx", True)
             While (client.DoDownload > 0)
@@ -239,7 +239,7 @@ Partial Public Class CommentaryUpdateCenter
                 For Each Item As Object In ListItem.SelectedItems
                     change = True
                     CheckFileExist.IsEnabled = False
-                    remotePathMap = "commentary/files"
+                    remotePath = "commentary/files"
                     strItem = TryCast(Item, String)
                     Dim conn As New Connection
                     Dim cmd As New Recordset
@@ -296,7 +296,7 @@ Partial Public Class CommentaryUpdateCenter
             Me.Dispatcher.Invoke(New DisableDownload(AddressOf DisableDownloadButton))
             Dim client As FTPLib.FTP = New FTPLib.FTP()
             client.Connect(remoteHost, remoteUser, remotePass)
-            client.ChangeDir(remotePathMap)
+            client.ChangeDir(remotePath)
 
             client.OpenDownload("brariren\Commentary\", strItem & ".cem", True)
             While (client.DoDownload > 0)

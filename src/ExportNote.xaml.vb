@@ -41,9 +41,9 @@ Partial Public Class ExportNote
             constringConection = "PROVIDER=Microsoft.Jet.OLEDB.4.0;DATA SOURCE=" & System.AppDomain.CurrentDomain.BaseDirectory & "brariren\data\Note.dat"
             cnconections.Open(constringConection)
             sqlstatment = " SELECT DISTINCT Book  FROM  Bible"
-            ' Cursor type 1 (keyset) makes RecordCount exact; a forward-only cursor would report
+            ' A keyset cursor makes RecordCount exact; a forward-only cursor would report
             ' -1 and the loop would never run.
-            rsfillbook.Open(sqlstatment, cnconections, 1, 3)
+            rsfillbook.Open(sqlstatment, cnconections, ADODB.CursorTypeEnum.adOpenKeyset, ADODB.LockTypeEnum.adLockOptimistic)
 
 
             For i As Integer = 1 To rsfillbook.RecordCount
@@ -150,7 +150,7 @@ Partial Public Class ExportNote
         constring = "PROVIDER=Microsoft.Jet.OLEDB.4.0;DATA SOURCE=" & path
         cnconections.Open(constring)
         sqlstatment = " Delete *  FROM  Bible"
-        rsdeleterecord.Open(sqlstatment, cnconections, 1, 3)
+        rsdeleterecord.Open(sqlstatment, cnconections, ADODB.CursorTypeEnum.adOpenKeyset, ADODB.LockTypeEnum.adLockOptimistic)
 
         cnconections.Close()
     End Sub
@@ -186,13 +186,13 @@ Partial Public Class ExportNote
                 ' The book number goes into the SQL unquoted, so selectbooknumber_FA must return a
                 ' number.
                 sqlstatment = " SELECT *   FROM  Bible where ( Book =" & BibleChapterandVerseInfo.selectbooknumber_FA(Trim(selitm)) & ")"
-                rscopyfromlocall.Open(sqlstatment, cnconections, 1, 3)
+                rscopyfromlocall.Open(sqlstatment, cnconections, ADODB.CursorTypeEnum.adOpenKeyset, ADODB.LockTypeEnum.adLockOptimistic)
 
 
                 sqlstatment = " SELECT *  FROM  Bible  "
 
                 ' Reopened for each book; AddNew appends, so notes from earlier books stay.
-                rscopytolocal.Open(sqlstatment, cnconlocall, 1, 3)
+                rscopytolocal.Open(sqlstatment, cnconlocall, ADODB.CursorTypeEnum.adOpenKeyset, ADODB.LockTypeEnum.adLockOptimistic)
 
                 For i As Integer = 1 To rscopyfromlocall.RecordCount
 
@@ -243,7 +243,7 @@ Partial Public Class ExportNote
 
 
         sqlstatment = " SELECT *  FROM  Bible"
-        rscopyfromlocall.Open(sqlstatment, cnconections, 1, 3)
+        rscopyfromlocall.Open(sqlstatment, cnconections, ADODB.CursorTypeEnum.adOpenKeyset, ADODB.LockTypeEnum.adLockOptimistic)
 
         For i As Integer = 1 To rscopyfromlocall.RecordCount
 

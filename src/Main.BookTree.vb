@@ -102,7 +102,7 @@ Partial Public Class Main
             End If
 
             BookTree.Items.Add(parentItem)
-            For c As Byte = 1 To BibleChapterandVerseInfo.CounterBob(Bo)
+            For c As Byte = 1 To BibleChapterandVerseInfo.ChapterCount(Bo)
                 Dim childItem As New RadTreeViewItem()
                 ' Str puts a leading space before non-negative numbers, hence Trim. The "-" is
                 ' what Selected splits on to read the chapter.

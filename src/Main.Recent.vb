@@ -34,9 +34,9 @@ Partial Public Class Main
             ' At most 13 rows come back, newest ID first. recent1 holds the latest entry, and
             ' recent14 and recent15 stay hidden after this method.
             sSQL = " SELECT Top 13 " & "* FROM recent ORDER BY ID DESC "
-            ' Cursor type 1 is a keyset cursor. A forward-only cursor would report RecordCount as
+            ' A keyset cursor counts its rows. A forward-only cursor would report RecordCount as
             ' -1, and the bounds and the loop below depend on the real count.
-            rs.Open(sSQL, cn, 1, 3)
+            rs.Open(sSQL, cn, CursorTypeEnum.adOpenKeyset, LockTypeEnum.adLockOptimistic)
             ' Every button is hidden and disabled first, so entries from an earlier load do not
             ' linger when the table now has fewer rows.
             recent1.IsEnabled = False

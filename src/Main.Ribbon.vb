@@ -227,7 +227,7 @@ Partial Public Class Main
 
     Private Sub Downloadmap_Click(sender As Object, e As RoutedEventArgs) Handles Downloadmap.Click
         Try
-            Dim updatecenter As New UpdateCenter()
+            Dim updatecenter As New MapUpdateCenter()
             updatecenter.Owner = Me
             updatecenter.Show()
 

@@ -39,9 +39,9 @@ Partial Public Class Main
         EncryptFile.unlock(AppDomain.CurrentDomain.BaseDirectory & "brariren\" & CheckFolderandFile.folderpath(0) & "\" & CheckFolderandFile.biblefilename(Tab).FileName)
 
         mycon.Open(connpath)
-        ' Cursor type 1 is a keyset cursor. It reports a real RecordCount, which the verse loop
+        ' A keyset cursor reports a real RecordCount, which the verse loop
         ' uses as its bound; a forward-only cursor would report -1.
-        myrst.Open(sqlstring, mycon, 1, 3)
+        myrst.Open(sqlstring, mycon, ADODB.CursorTypeEnum.adOpenKeyset, ADODB.LockTypeEnum.adLockOptimistic)
         Dim chap As Byte
 
         Dim V As Integer
@@ -51,7 +51,7 @@ Partial Public Class Main
         paragraph = New System.Windows.Documents.Paragraph
         ' This builds one link per chapter of the current book. Str(12) yields " 12", so the Trims
         ' produce the Name "V12". loadtopbottom splits on "V" to recover the chapter.
-        For chap = 1 To BibleChapterandVerseInfo.CounterBob(BibleChapterandVerseInfo.Booknumber)
+        For chap = 1 To BibleChapterandVerseInfo.ChapterCount(BibleChapterandVerseInfo.Booknumber)
             Dim Hprun As New System.Windows.Documents.Run(Str(chap) & " ")
             Dim hyperlm As New System.Windows.Documents.Hyperlink(Hprun)
             hyperlm.Name = Trim("V" & Trim(Str(chap)))
@@ -227,7 +227,7 @@ Partial Public Class Main
 
         ' A second chapter strip at the bottom uses the same Names and handler as the top one, so
         ' either strip navigates.
-        For chap = 1 To BibleChapterandVerseInfo.CounterBob(BibleChapterandVerseInfo.Booknumber)
+        For chap = 1 To BibleChapterandVerseInfo.ChapterCount(BibleChapterandVerseInfo.Booknumber)
             Dim Hprun5 As New System.Windows.Documents.Run(Str(chap) & " ")
             Dim hyperlm5 As New System.Windows.Documents.Hyperlink(Hprun5)
             hyperlm5.Name = Trim("V" & Trim(Str(chap)))

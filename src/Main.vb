@@ -73,9 +73,9 @@ Partial Public Class Main
 
         Dim i As Integer
 
-        ' Cursor type 1 (keyset) and lock type 3 (optimistic). A keyset cursor reports a real
+        ' A keyset cursor with optimistic locking reports a real
         ' RecordCount. A forward-only cursor reports -1, and the loop would then never run.
-        RsOrder.Open(strsql, cn, 1, 3)
+        RsOrder.Open(strsql, cn, ADODB.CursorTypeEnum.adOpenKeyset, ADODB.LockTypeEnum.adLockOptimistic)
         With RsOrder
 
             For i = 1 To .RecordCount
@@ -121,7 +121,7 @@ Partial Public Class Main
         ' becomes "%Gen%" with size 5.
         cmd.Parameters.Append(cmd.CreateParameter("BookSearch", ADODB.DataTypeEnum.adVarWChar, ADODB.ParameterDirectionEnum.adParamInput, Len(Trim(str)) + 2, "%" & Trim(str) & "%"))
 
-        RsOrder.Open(cmd, , 1, 3)
+        RsOrder.Open(cmd, , ADODB.CursorTypeEnum.adOpenKeyset, ADODB.LockTypeEnum.adLockOptimistic)
         With RsOrder
 
             ' Each match overwrites the combo text, so the last matching row wins. With no match,
@@ -142,7 +142,7 @@ Partial Public Class Main
     ''' Startup sequence called from Main_Loaded. Any exception ends the remaining steps at once, so
     ''' later parts never run: the about download, the fast-access list and the location boxes.
     ''' </summary>
-    Public Sub DoSomething()
+    Public Sub LoadWindowContent()
         Try
 
             xmlReader()
@@ -184,7 +184,7 @@ Partial Public Class Main
             LoadMarkup(CStr(numTabActive), Booknumber, Bookchapter)
 
             fd(numTabActive - 1).Focus()
-            HelpButton()
+            StartMessageDownload()
             TextParallel.Blocks.Clear()
             Addreferenceforfiesttime()
 
@@ -281,7 +281,7 @@ Partial Public Class Main
     ''' The help button is hidden during startup and shown only after a message file has been
     ''' downloaded.
     ''' </summary>
-    Private Sub HelpButton()
+    Private Sub StartMessageDownload()
         If My.Computer.Network.IsAvailable Then
             Dim MessageThreading As Thread
             MessageThreading = New Thread(AddressOf DownloadMessage)
@@ -323,13 +323,13 @@ Partial Public Class Main
         MessageReader()
     End Sub
     ''' <summary>
-    ''' DoSomething catches its own exceptions, so errors from it surface as a message box rather
+    ''' LoadWindowContent catches its own exceptions, so errors from it surface as a message box rather
     ''' than being skipped here.
     ''' </summary>
     Private Sub Main_Loaded(ByVal sender As System.Object, ByVal e As System.Windows.RoutedEventArgs) Handles Me.Loaded
         On Error Resume Next
 
-        DoSomething()
+        LoadWindowContent()
 
     End Sub
     ''' <summary>

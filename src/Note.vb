@@ -16,9 +16,9 @@ Public Module Note
             ' Val turns the stored book and chapter into numbers for the SQL text. Non-numeric
             ' text becomes 0, so it matches Book = 0.
             strsql = " SELECT * FROM  Bible where ( Book =" & Val(BibleChapterandVerseInfo.Booknumber) & ") And ( Chapter =" & Val(BibleChapterandVerseInfo.Bookchapter) & " ) "
-            ' Cursor type 1 (keyset) with lock type 3 (optimistic) is needed so RecordCount is
+            ' A keyset cursor with optimistic locking is needed so RecordCount is
             ' real and the row can be edited in place.
-            adorecset.Open(strsql, AdoCon, 1, 3)
+            adorecset.Open(strsql, AdoCon, ADODB.CursorTypeEnum.adOpenKeyset, ADODB.LockTypeEnum.adLockOptimistic)
             ' Keeps at most one note per book and chapter: add a row when none exists, otherwise
             ' overwrite the first match.
             If adorecset.RecordCount() = 0 Then
@@ -59,7 +59,7 @@ Public Module Note
             AdoCon.Open(ConPath)
             ' A DELETE returns no rows, so only the connection is closed afterwards.
             strsql = " Delete * FROM  Bible where ( Book =" & Val(BibleChapterandVerseInfo.Booknumber) & ") And ( Chapter =" & Val(BibleChapterandVerseInfo.Bookchapter) & " ) "
-            adorecset.Open(strsql, AdoCon, 1, 3)
+            adorecset.Open(strsql, AdoCon, ADODB.CursorTypeEnum.adOpenKeyset, ADODB.LockTypeEnum.adLockOptimistic)
             AdoCon.Close()
             EncryptFile.unlock(AppDomain.CurrentDomain.BaseDirectory & "brariren\" & CheckFolderandFile.folderpath(1) & "\Note.dat")
         Catch ex As Exception
@@ -84,7 +84,7 @@ Public Module Note
             ConPath = "PROVIDER=Microsoft.Jet.OLEDB.4.0;DATA SOURCE=" & AppDomain.CurrentDomain.BaseDirectory & "brariren\" & CheckFolderandFile.folderpath(1) & "\Note.dat"
             AdoCon.Open(ConPath)
             strsql = " SELECT * FROM  Bible where ( Book =" & Val(BibleChapterandVerseInfo.Booknumber) & ") And ( Chapter =" & Val(BibleChapterandVerseInfo.Bookchapter) & " )  "
-            adorecset.Open(strsql, AdoCon, 1, 3)
+            adorecset.Open(strsql, AdoCon, ADODB.CursorTypeEnum.adOpenKeyset, ADODB.LockTypeEnum.adLockOptimistic)
             If adorecset.RecordCount() = 0 Then
 
             Else

@@ -256,7 +256,7 @@ Public Class TabDocReader
       BibleChapterLink.FlowDirection = FlowDirection.LeftToRight
       flowdoc.Blocks.FirstBlock.FlowDirection = Windows.FlowDirection.LeftToRight
     End If
-    For LinkChapter = 1 To CounterBob(BibleChapterandVerseInfo.Booknumber)
+    For LinkChapter = 1 To ChapterCount(BibleChapterandVerseInfo.Booknumber)
       Dim NumberChapter As New Run(Str(LinkChapter) & " ")
       Dim ChapterLink As New Hyperlink(NumberChapter)
       ' Str puts a leading space before positive numbers, so Trim is needed to turn chapter 7 into
@@ -422,7 +422,7 @@ Public Class TabDocReader
     flowdoc.Blocks.Add(linkparaCopyright)
 
     Dim BibleChapterLink2 As New Paragraph
-    For LinkChapter = 1 To CounterBob(BibleChapterandVerseInfo.Booknumber)
+    For LinkChapter = 1 To ChapterCount(BibleChapterandVerseInfo.Booknumber)
       Dim NumberChapter As New Run(Str(LinkChapter) & " ")
       Dim ChapterLink As New Hyperlink(NumberChapter)
       ChapterLink.Foreground = Brushes.DarkRed

@@ -5,7 +5,7 @@ Imports System.IO
 Imports System.Windows
 Imports System.Windows.Controls
 Imports Brariren.FTPLib
-Public Class UpdateCenter
+Public Class MapUpdateCenter
     Inherits System.Windows.Window
     Public remotePathMap As String
     Public mes As String
@@ -117,7 +117,7 @@ Public Class UpdateCenter
             DB.Open(StrOLEDB)
 
             STRSQL = " SELECT * FROM  ListFile"
-            rs.Open(STRSQL, DB, 1, 3)
+            rs.Open(STRSQL, DB, ADODB.CursorTypeEnum.adOpenKeyset, ADODB.LockTypeEnum.adLockOptimistic)
 
             countaddFile = 0
 
@@ -183,7 +183,7 @@ Public Class UpdateCenter
                     DB.Open(StrOLEDB)
 
                     STRSQL = " SELECT * FROM  listfile where( NameFile ='" & Replace(strItem, "'", "''") & "' )"
-                    rs.Open(STRSQL, DB, 1, 3)
+                    rs.Open(STRSQL, DB, ADODB.CursorTypeEnum.adOpenKeyset, ADODB.LockTypeEnum.adLockOptimistic)
                     rs.MoveFirst()
                     Dim i As Integer
                     For i = 1 To rs.RecordCount
@@ -281,7 +281,7 @@ Public Class UpdateCenter
         DB.Open(StrOLEDB)
 
         STRSQL = " SELECT * FROM  listfile where ( ID = " & strItem & " )"
-        rs.Open(STRSQL, DB, 1, 3)
+        rs.Open(STRSQL, DB, ADODB.CursorTypeEnum.adOpenKeyset, ADODB.LockTypeEnum.adLockOptimistic)
         rs.MoveFirst()
         Dim i As Integer
         For i = 1 To rs.RecordCount
@@ -298,7 +298,7 @@ Public Class UpdateCenter
         DB.Open(StrOLEDB)
 
         STRSQL = " SELECT * FROM  listfile"
-        rs.Open(STRSQL, DB, 1, 3)
+        rs.Open(STRSQL, DB, ADODB.CursorTypeEnum.adOpenKeyset, ADODB.LockTypeEnum.adLockOptimistic)
 
 
         rs.AddNew()
@@ -373,7 +373,7 @@ Public Class UpdateCenter
             DB.Open(StrOLEDB)
 
             STRSQL = " SELECT * FROM  ListFile"
-            rs.Open(STRSQL, DB, 1, 3)
+            rs.Open(STRSQL, DB, ADODB.CursorTypeEnum.adOpenKeyset, ADODB.LockTypeEnum.adLockOptimistic)
 
             countaddFile = 0
 
@@ -418,7 +418,7 @@ Public Class UpdateCenter
             DB.Open(StrOLEDB)
 
             STRSQL = " SELECT * FROM  ListFile"
-            rs.Open(STRSQL, DB, 1, 3)
+            rs.Open(STRSQL, DB, ADODB.CursorTypeEnum.adOpenKeyset, ADODB.LockTypeEnum.adLockOptimistic)
 
             For i = 1 To rs.RecordCount
                 ListItem.Items.Add(rs.Fields.Item("NameFile").Value)

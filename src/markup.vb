@@ -23,7 +23,7 @@ Module markup
             AdoCon.Open(ConPath)
             ' Single quotes in action are doubled so the text stays one SQL string literal.
             strsql = " SELECT * FROM  Overlay where ( translatetab =" & translatename & ") And ( book =" & Book & ") And ( chapter =" & chapter & ") And ( st =" & st & ") And ( en =" & en & ") And ( action ='" & Replace(action, "'", "''") & "' ) "
-            adorecset.Open(strsql, AdoCon, 1, 3)
+            adorecset.Open(strsql, AdoCon, ADODB.CursorTypeEnum.adOpenKeyset, ADODB.LockTypeEnum.adLockOptimistic)
             ' A row is added only when all six columns match nothing, so saving the same markup
             ' twice stores one row.
             If adorecset.RecordCount = 0 Then
@@ -67,7 +67,7 @@ Module markup
             ' Removes every markup of any action whose range lies inside st..en. For example st=3,
             ' en=7 removes 4-6 but not 2-5.
             strsql = " Delete * FROM  Overlay where ( translatetab =" & Val(translatename) & ") And ( book =" & Book & ") And ( chapter =" & chapter & ") And ( st >=" & st & ") And ( en <=" & en & ")"
-            adorecset.Open(strsql, AdoCon, 1, 3)
+            adorecset.Open(strsql, AdoCon, ADODB.CursorTypeEnum.adOpenKeyset, ADODB.LockTypeEnum.adLockOptimistic)
         Finally
             If AdoCon.State = ADODB.ObjectStateEnum.adStateOpen Then AdoCon.Close()
             EncryptFile.unlock(AppDomain.CurrentDomain.BaseDirectory & "brariren\" & CheckFolderandFile.folderpath(1) & "\markup.dat")

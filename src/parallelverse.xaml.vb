@@ -205,7 +205,7 @@ Dim MaxChapter As Byte
             If booknumber = 0 Then
                 booknumber = 1
             End If
-            MaxChapter = BibleChapterandVerseInfo.CounterBob(booknumber)
+            MaxChapter = BibleChapterandVerseInfo.ChapterCount(booknumber)
             ' If Chapter is empty or not a number, CInt raises here after MaxChapter has already
             ' been updated. Maxverse then keeps its previous value, and the Catch closes the file
             ' and runs the closing unlock.
@@ -338,7 +338,7 @@ Dim MaxChapter As Byte
                     ' For example, leaving chapter 1 verse 1 of book index 3 lands on book index
                     ' 2, its last chapter and last verse.
                     Verse1.Text = 1
-                    Chapter.Text = BibleChapterandVerseInfo.CounterBob(Bookmarktext.SelectedIndex + 1)
+                    Chapter.Text = BibleChapterandVerseInfo.ChapterCount(Bookmarktext.SelectedIndex + 1)
                     MaxVersefinder()
                     Verse1.Text = Maxverse
                     Chapter.Text = MaxChapter

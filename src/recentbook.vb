@@ -15,7 +15,7 @@ Module RecentBook
         Try
             AdoCon.Open(ConPath)
             strsql = " SELECT * FROM  Recent "
-            adorecset.Open(strsql, AdoCon, 1, 3)
+            adorecset.Open(strsql, AdoCon, ADODB.CursorTypeEnum.adOpenKeyset, ADODB.LockTypeEnum.adLockOptimistic)
             ' Adds a row on every call without checking for a match, so reading the same verse
             ' again adds another row.
             adorecset.AddNew()

@@ -9,7 +9,7 @@ Imports System.IO
 Imports Brariren.FTPLib
 Public Class VersionChecker
 
-    Public remotePathMap As String
+    Public remotePath As String
     Public mes As String
     Public remotePort As Integer
     Public bytes As Integer
@@ -41,7 +41,7 @@ Public Class VersionChecker
 
         Try
 
-            remotePathMap = "brariren/files"
+            remotePath = "brariren/files"
             remotePort = 21
             debug = False
             logined = False
@@ -49,7 +49,7 @@ Public Class VersionChecker
             targetFileName = Nothing
             Dim FTP = New FTPLib.FTP
             FTP.Connect(remoteHost, remoteUser, remotePass)
-            FTP.ChangeDir(remotePathMap)
+            FTP.ChangeDir(remotePath)
             perc = 0
             FTP.OpenDownload(Nothing, "version.xml", True)
             While FTP.DoDownload() > 0

@@ -51,7 +51,7 @@ Public Class MapLockTests
         ' Entered as the map update centre's adddownloadfiletoindex does, its ID as text.
         Dim cn As Connection = Open(index)
         Dim rs As New Recordset
-        rs.Open(" SELECT * FROM  listfile", cn, 1, 3)
+        rs.Open(" SELECT * FROM  listfile", cn, CursorTypeEnum.adOpenKeyset, LockTypeEnum.adLockOptimistic)
         rs.AddNew()
         rs.Fields("NameFile").Value = "اورشلیم"
         rs.Fields("ID").Value = "12"

@@ -33,7 +33,7 @@ Public Class NoteTests
         EncryptFile.unlock(data & file)
         Dim cn As New ADODB.Connection, rs As New ADODB.Recordset
         cn.Open("PROVIDER=Microsoft.Jet.OLEDB.4.0;DATA SOURCE=" & data & file)
-        rs.Open(sql, cn, 1, 3)
+        rs.Open(sql, cn, ADODB.CursorTypeEnum.adOpenKeyset, ADODB.LockTypeEnum.adLockOptimistic)
         For i = 1 To rs.RecordCount
             found.Add(String.Join(",", Enumerable.Range(0, 2).Select(Function(k) rs.Fields(k).Value)))
             rs.MoveNext()

@@ -39,7 +39,7 @@ Public Class ReadingTests
         cn.Open("PROVIDER=Microsoft.Jet.OLEDB.4.0;DATA SOURCE=" & copy)
 
         Dim rs As New ADODB.Recordset
-        rs.Open(" SELECT *  FROM  Info" & " where (BookSearch  LIKE '%" & Trim(";") & "%' ) ", cn, 1, 3)
+        rs.Open(" SELECT *  FROM  Info" & " where (BookSearch  LIKE '%" & Trim(";") & "%' ) ", cn, ADODB.CursorTypeEnum.adOpenKeyset, ADODB.LockTypeEnum.adLockOptimistic)
         Dim listed As New List(Of String)
         Dim keys As New List(Of String())
         For i = 1 To rs.RecordCount
@@ -56,7 +56,7 @@ Public Class ReadingTests
                          cmd.CommandText = " SELECT *  FROM  Info" & " where (BookSearch  LIKE ? ) "
                          cmd.Parameters.Append(cmd.CreateParameter("BookSearch", ADODB.DataTypeEnum.adVarWChar, ADODB.ParameterDirectionEnum.adParamInput, Len(Trim(str)) + 2, "%" & Trim(str) & "%"))
                          Dim found As New ADODB.Recordset
-                         found.Open(cmd, , 1, 3)
+                         found.Open(cmd, , ADODB.CursorTypeEnum.adOpenKeyset, ADODB.LockTypeEnum.adLockOptimistic)
                          Dim text As String = str
                          For i = 1 To found.RecordCount
                              If lastWins OrElse i = 1 Then text = found.Fields("BookName").Value
@@ -90,7 +90,7 @@ Public Class ReadingTests
             Dim cn As New ADODB.Connection
             cn.Open("PROVIDER=Microsoft.Jet.OLEDB.4.0;DATA SOURCE=" & markup)
             Dim rs As New ADODB.Recordset
-            rs.Open(" SELECT Top 13 " & "* FROM recent ORDER BY ID DESC ", cn, 1, 3)
+            rs.Open(" SELECT Top 13 " & "* FROM recent ORDER BY ID DESC ", cn, ADODB.CursorTypeEnum.adOpenKeyset, ADODB.LockTypeEnum.adLockOptimistic)
             Assert.Equal(2, rs.RecordCount)
             ' Numbers, as Loadrecent's Str and NameBook_Fa(book) take them.
             Assert.Equal(New Object() {43, 3, 16}, {rs.Fields("book").Value, rs.Fields("chapter").Value, rs.Fields("Verse").Value})
@@ -122,7 +122,7 @@ Public Class ReadingTests
             Booknumber = "40" : Bookchapter = "5" : Versenumber = "3"
             SaveandLoad.SaveversonExit()
             Versenumber = "1"
-            ' As DoSomething starts: the place is read, then the book tables are filled.
+            ' As LoadWindowContent starts: the place is read, then the book tables are filled.
             SaveandLoad.xmlReader()
             BibleChapterandVerseInfo.BibleBookInfo()
             Assert.Equal({"40", "5", "3"}, {Booknumber, Bookchapter, Versenumber})

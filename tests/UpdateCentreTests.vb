@@ -40,7 +40,7 @@ Public Class UpdateCentreTests
         Dim cn As New ADODB.Connection
         cn.Open("PROVIDER=Microsoft.Jet.OLEDB.4.0;DATA SOURCE=" & local & file)
         Dim rs As New ADODB.Recordset
-        rs.Open(sql, cn, 1, 3)
+        rs.Open(sql, cn, ADODB.CursorTypeEnum.adOpenKeyset, ADODB.LockTypeEnum.adLockOptimistic)
         read(rs)
         rs.Close()
         cn.Close()

@@ -94,7 +94,7 @@ Namespace My
             Public m_parallelverse As parallelverse
             Public m_Splash As Splash
             Public m_supportcenter As supportcenter
-            Public m_UpdateCenter As UpdateCenter
+            Public m_MapUpdateCenter As MapUpdateCenter
             Public m_VersionChecker As VersionChecker
             Public m_VisibilityofBible As VisibilityofBible
 
@@ -367,17 +367,17 @@ Namespace My
                 End Set
             End Property
             <Global.System.Diagnostics.CodeAnalysis.SuppressMessageAttribute("Microsoft.Performance", "CA1811:AvoidUncalledPrivateCode")> _
-            Public Property UpdateCenter() As UpdateCenter
+            Public Property MapUpdateCenter() As MapUpdateCenter
                 <Global.System.Diagnostics.DebuggerNonUserCodeAttribute()> _
                 Get
-                    m_UpdateCenter = Create__Instance__(m_UpdateCenter)
-                    Return m_UpdateCenter
+                    m_MapUpdateCenter = Create__Instance__(m_MapUpdateCenter)
+                    Return m_MapUpdateCenter
                 End Get
                 <Global.System.Diagnostics.DebuggerNonUserCodeAttribute()> _
-                Set(ByVal value As UpdateCenter)
-                    If value Is m_UpdateCenter Then Return
+                Set(ByVal value As MapUpdateCenter)
+                    If value Is m_MapUpdateCenter Then Return
                     If value Is Nothing Then
-                        Dispose__Instance__(m_UpdateCenter)
+                        Dispose__Instance__(m_MapUpdateCenter)
                         Return
                     End If
                     Throw New ArgumentException("Property can only be set to Nothing")
