@@ -2,7 +2,6 @@ Imports ADODB
 Imports System.Timers
 Imports Telerik.Windows.Controls
 Imports System.Windows.Threading
-Imports library
 Imports System.IO.Compression
 Imports System.Windows
 Imports System.Windows.Documents
@@ -46,7 +45,7 @@ Partial Public Class Main
             ' after this point still reaches the second call.
             EncryptFile.unlock(AppDomain.CurrentDomain.BaseDirectory & "brariren\" & CheckFolderandFile.folderpath(7) & "\" & CheckFolderandFile.Commentaryfilename(idx).FileName)
             dbprovider = "PROVIDER=Microsoft.Jet.OLEDB.4.0;" & "DATA SOURCE=" & AppDomain.CurrentDomain.BaseDirectory & "brariren\" & CheckFolderandFile.folderpath(7) & "\" & CheckFolderandFile.Commentaryfilename(idx).FileName
-            conn.Open((dbprovider))
+            conn.Open(dbprovider)
 
 
             ' CInt turns book and chapter into whole numbers before they go into the SQL text, and
@@ -66,10 +65,10 @@ Partial Public Class Main
                     Else
                         sql = rs.Fields("verse").Value & rs.Fields("verse2").Value
                     End If
-                    Dim b As New Run(sql)
-                    Dim h As New Hyperlink(b)
-                    h.Foreground = Brushes.Red
-                    paragerph.Inlines.Add(h)
+                    Dim verseLabelRun As New Run(sql)
+                    Dim verseLink As New Hyperlink(verseLabelRun)
+                    verseLink.Foreground = Brushes.Red
+                    paragerph.Inlines.Add(verseLink)
                 End If
 
                 ' Two spaces keep the verse label apart from the scripture text.
@@ -110,13 +109,13 @@ Partial Public Class Main
     End Sub
 
     Sub showparallel()
-        Dim Idx As Byte
-        Idx = SortArrayParallel()
+        Dim parallelCount As Byte
+        parallelCount = SortArrayParallel()
         TextParallel.Blocks.Clear()
         TextParallel.FontFamily = New System.Windows.Media.FontFamily("B Nazanin")
         TextParallel.FontSize = 18
 
-        CreateParallelTableb(Idx)
+        CreateParallelTableb(parallelCount)
         ' Printing is enabled only after the table has been built.
         PrintParallel.IsEnabled = True
 

@@ -70,7 +70,7 @@ Partial Public Class Main
         Dim p1 As New Paragraph()
         p1.TextAlignment = TextAlignment.Center
         p1.Foreground = Brushes.Red
-        p1.FontSize = "18"
+        p1.FontSize = 18
 
         p1.Inlines.Add(New Run(BibleChapterandVerseInfo.NameBook_Fa(CInt(BibleChapterandVerseInfo.Booknumber)) & " فصل " & BibleChapterandVerseInfo.Bookchapter & " آیه " & vss(1)))
         rPan(0).Header = "آیات مرتبط به " & BibleChapterandVerseInfo.NameBook_Fa(CInt(BibleChapterandVerseInfo.Booknumber)) & " فصل " & BibleChapterandVerseInfo.Bookchapter & " آیه " & vss(1)
@@ -98,7 +98,7 @@ Partial Public Class Main
             ' The name follows the form v<book>v<chapter>v<verse>, for example v43v3v16. The
             ' leading v keeps the name a valid WPF element name, which cannot start with a digit.
             ' Splitting on v then puts book, chapter and verse at indexes 1 to 3.
-            hlink.Name = Trim("v") & Trim(rs.Fields("Book").Value) & "v" & CInt(rs.Fields("Chapter").Value) & "v" & CInt(rs.Fields("Verse").Value)
+            hlink.Name = "v" & Trim(rs.Fields("Book").Value) & "v" & CInt(rs.Fields("Chapter").Value) & "v" & CInt(rs.Fields("Verse").Value)
             AddHandler hlink.Click, AddressOf refrenceload
             p.Inlines.Add(hlink)
             p.Inlines.Add("   " & PersianChar.ChangeWord(scripture))
@@ -120,13 +120,13 @@ Partial Public Class Main
         Dim r4 As New Run("Bible Cross References, Copyright © 2005 - 2013, All rights reserved www.brariren.org")
         Dim hlink4 As New Hyperlink(r4)
         hlink4.Foreground = Brushes.Navy
-        hlink4.Name = Trim("BrarirenSoftware")
+        hlink4.Name = "BrarirenSoftware"
         hlink4.TextDecorations = Nothing
         AddHandler hlink4.Click, AddressOf runhyperlink
 
         p4.Inlines.Add(hlink4)
         fdRef(0).Blocks.Add(p4)
-        'added for remember recent
+        ' Keeps this place in the recent list.
         Global.Brariren.RecentBook.SaveRecent()
         FastAccessBook.Text = BibleChapterandVerseInfo.NameBook_Fa(CInt(BibleChapterandVerseInfo.Booknumber))
         FastAccessChapter.Text = BibleChapterandVerseInfo.Bookchapter
@@ -147,7 +147,7 @@ Partial Public Class Main
             Dim p1 As Paragraph = New Paragraph()
             p1.TextAlignment = TextAlignment.Center
             p1.Foreground = Brushes.Red
-            p1.FontSize = "18"
+            p1.FontSize = 18
             p1.Inlines.Add("مقایسه  " & BibleChapterandVerseInfo.NameBook_Fa(CInt(BibleChapterandVerseInfo.Booknumber)) & " فصل " & BibleChapterandVerseInfo.Bookchapter & " آیه " & _
                    BibleChapterandVerseInfo.Versenumber & " در تمامی ترجمه‌ها ")
             rPan(1).Header = "مقایسه  " & BibleChapterandVerseInfo.NameBook_Fa(CInt(BibleChapterandVerseInfo.Booknumber)) & " فصل " & BibleChapterandVerseInfo.Bookchapter & " آیه " & _
@@ -227,7 +227,7 @@ Partial Public Class Main
         Dim p1 As New Paragraph()
         p1.TextAlignment = TextAlignment.Center
         p1.Foreground = Brushes.Red
-        p1.FontSize = "18"
+        p1.FontSize = 18
 
         p1.Inlines.Add(New Run(BibleChapterandVerseInfo.NameBook_Fa(CInt(BibleChapterandVerseInfo.Booknumber)) & " فصل " & BibleChapterandVerseInfo.Bookchapter & " آیه " & BibleChapterandVerseInfo.Versenumber))
         rPan(0).Header = "آیات مرتبط به " & BibleChapterandVerseInfo.NameBook_Fa(CInt(BibleChapterandVerseInfo.Booknumber)) & " فصل " & BibleChapterandVerseInfo.Bookchapter & " آیه " & BibleChapterandVerseInfo.Versenumber
@@ -250,7 +250,7 @@ Partial Public Class Main
             Dim hlink As New Hyperlink(r)
             hlink.Foreground = Brushes.DarkCyan
             hlink.FontWeight = System.Windows.FontWeight.FromOpenTypeWeight(99)
-            hlink.Name = Trim("v") & Trim(rs.Fields("Book").Value) & "v" & CInt(rs.Fields("Chapter").Value) & "v" & CInt(rs.Fields("Verse").Value)
+            hlink.Name = "v" & Trim(rs.Fields("Book").Value) & "v" & CInt(rs.Fields("Chapter").Value) & "v" & CInt(rs.Fields("Verse").Value)
             AddHandler hlink.Click, AddressOf refrenceload
             p.Inlines.Add(hlink)
             p.Inlines.Add("   " & PersianChar.ChangeWord(scripture))
@@ -275,7 +275,7 @@ Partial Public Class Main
         Dim r4 As New Run("Bible Cross References, Copyright © 2005 - 2013, All rights reserved www.brariren.org")
         Dim hlink4 As New Hyperlink(r4)
         hlink4.Foreground = Brushes.Navy
-        hlink4.Name = Trim("BrarirenSoftware")
+        hlink4.Name = "BrarirenSoftware"
         hlink4.TextDecorations = Nothing
 
         AddHandler hlink4.Click, AddressOf runhyperlink

@@ -1,5 +1,4 @@
 Imports System.Windows
-Imports Brariren.Newauthntication
 Imports System.IO
 ''' <summary>
 ''' Admin window with a rename and a lock button for each content folder; each folder is chosen by

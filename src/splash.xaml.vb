@@ -9,13 +9,13 @@ Partial Public Class Splash
 
         ' This call is required by the designer.
         InitializeComponent()
-        SoftwareIsRun()
+        ExitIfAlreadyRunning()
         txtBrarirenVersion.FlowDirection = System.Windows.FlowDirection.RightToLeft
         txtBrarirenVersion.Text = My.Application.Info.Version.ToString
         ' Add any initialization after the InitializeComponent() call.
     End Sub
 
-    Private Sub SoftwareIsRun()
+    Private Sub ExitIfAlreadyRunning()
         If UBound(System.Diagnostics.Process.GetProcessesByName(Diagnostics.Process.GetCurrentProcess.ProcessName)) > 0 Then
             MsgBox("نرم‌افزار نمونه در حال اجرا است", MsgBoxStyle.MsgBoxRight Or MsgBoxStyle.MsgBoxRtlReading, "نرم‌افزار نمونه")
             End
@@ -27,7 +27,7 @@ Partial Public Class Splash
     Private Sub Splash_Closed(sender As Object, e As EventArgs) Handles Me.Closed
         Me.Close()
     End Sub
-    ' === The waited method when the window is loaded
+    ' Shows the main window from a background thread once the splash has loaded.
     Private Sub Splash_Loaded(ByVal sender As Object, ByVal e As System.Windows.RoutedEventArgs) Handles Me.Loaded
 
         Dim thread As New Thread(AddressOf Me.showmainwindow)
