@@ -4,23 +4,21 @@ Module EncryptFile
     ''' XORs the Long in records 1 to 383 with key * j plus a constant. Running it twice restores
     ''' the file, so callers pair it. Errors are swallowed.
     ''' </summary>
-    Public Function unlock(ByVal p As String)
+    Public Function unlock(ByVal filePath As String)
         unlock = ""
         Try
             Dim j As Integer
             Dim Filenumber As Integer = FreeFile()
-            Dim filepath As String
             Dim key As Long
-            Dim TempByte As Long
-            filepath = p
-            FileOpen(Filenumber, filepath, OpenMode.Random, OpenAccess.ReadWrite, OpenShare.Shared)
+            Dim record As Long
+            FileOpen(Filenumber, filePath, OpenMode.Random, OpenAccess.ReadWrite, OpenShare.Shared)
             key = 1011010100
             For j = 1 To 383
-                FileGet(Filenumber, TempByte, j)
+                FileGet(Filenumber, record, j)
                 ' The mask depends on the record number, so records must be read and written back
                 ' at the same j.
-                TempByte = TempByte Xor (key * j + Long.Parse("15425687230"))
-                FilePut(Filenumber, TempByte, j)
+                record = record Xor (key * j + Long.Parse("15425687230"))
+                FilePut(Filenumber, record, j)
             Next
 
             FileClose(Filenumber)
@@ -41,9 +39,9 @@ Module EncryptFile
             If Microsoft.VisualBasic.Right(oFile.Name, lenght) = Inputextension Then
                 ' Takes the text before the first dot, so "a.b.mdb" becomes "a" plus
                 ' OutoutExtension.
-                Dim myString As String() = Microsoft.VisualBasic.Split(oFile.Name, ".")
+                Dim nameParts As String() = Microsoft.VisualBasic.Split(oFile.Name, ".")
                 ' Path is joined directly to the name, so it must end with a separator.
-                My.Computer.FileSystem.RenameFile(Path & oFile.Name, myString(0) & OutoutExtension)
+                My.Computer.FileSystem.RenameFile(Path & oFile.Name, nameParts(0) & OutoutExtension)
             End If
 
         Next
@@ -100,7 +98,7 @@ Module EncryptFile
 
     End Sub
 
-    Private Function CheckBrarirenFile(ByVal connStr As String)
+    Private Function CheckBrarirenFile(ByVal directoryPath As String)
         Dim adocon As New ADODB.Connection
         Dim ConPath As String
         Dim adorecset As New ADODB.Recordset
@@ -111,9 +109,9 @@ Module EncryptFile
         ' Visits every folderpath entry except the last one.
         For indexer = LBound(CheckFolderandFile.folderpath) To UBound(CheckFolderandFile.folderpath) - 1
 
-            Dim dii As New IO.DirectoryInfo(connStr)
+            Dim dii As New IO.DirectoryInfo(directoryPath)
             Dim NamefileArray As IO.FileInfo() = dii.GetFiles
-            Dim bibleLenght As String = AppDomain.CurrentDomain.BaseDirectory + "brariren\" + CheckFolderandFile.folderpath(indexer)
+            Dim folderFullPath As String = AppDomain.CurrentDomain.BaseDirectory + "brariren\" + CheckFolderandFile.folderpath(indexer)
             Dim filecount As Byte = 0
             filecount = NamefileArray.Count
 
@@ -131,12 +129,12 @@ Module EncryptFile
                 If Microsoft.VisualBasic.Right(FileName.ToString, 3) = "mdb" Then
 
                     CheckFolderandFile.biblefilename(indexer).FileName = FileName.ToString
-                    ConPath = "PROVIDER=Microsoft.Jet.OLEDB.4.0;DATA SOURCE=" & bibleLenght & "\" & CheckFolderandFile.biblefilename(filecount).FileName
+                    ConPath = "PROVIDER=Microsoft.Jet.OLEDB.4.0;DATA SOURCE=" & folderFullPath & "\" & CheckFolderandFile.biblefilename(filecount).FileName
                     adocon.Open(ConPath)
                     If Err.Number = -2147467259 Then
 
                     Else
-                        unlock(bibleLenght & "\" & CheckFolderandFile.biblefilename(filecount).FileName)
+                        unlock(folderFullPath & "\" & CheckFolderandFile.biblefilename(filecount).FileName)
 
                     End If
                     filecount = filecount + 1
