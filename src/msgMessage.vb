@@ -58,8 +58,8 @@ Module msgMessage
     End Sub
 
     Public Sub AddNewMessage(ByVal subject As String, ByVal content As String, ByVal [date] As String)
-        Dim mCase As XmlElement
-        Dim mGrade As XmlElement
+        Dim contentElement As XmlElement
+        Dim dateElement As XmlElement
         ' The first message creates the file. Later messages are put first under the existing
         ' root, so older ones are kept after them.
         If Not My.Computer.FileSystem.FileExists(AppDomain.CurrentDomain.BaseDirectory & "Message.msg") Then
@@ -67,23 +67,23 @@ Module msgMessage
         Else
 
             Dim doc As New XmlDocument
-            Dim caseSubject As XmlElement
+            Dim subjectElement As XmlElement
             doc.Load(AppDomain.CurrentDomain.BaseDirectory & "Message.msg")
-            Dim caseNode As XmlElement = doc.CreateElement("Message")
-            caseSubject = doc.CreateElement("Subject")
-            caseSubject.InnerText = subject
-            mCase = doc.CreateElement("Content")
-            mCase.InnerText = content
-            mGrade = doc.CreateElement("msgDate")
-            mGrade.InnerText = [date]
+            Dim messageElement As XmlElement = doc.CreateElement("Message")
+            subjectElement = doc.CreateElement("Subject")
+            subjectElement.InnerText = subject
+            contentElement = doc.CreateElement("Content")
+            contentElement.InnerText = content
+            dateElement = doc.CreateElement("msgDate")
+            dateElement.InnerText = [date]
 
-            caseNode.AppendChild(caseSubject)
-            caseNode.AppendChild(mCase)
-            caseNode.AppendChild(mGrade)
+            messageElement.AppendChild(subjectElement)
+            messageElement.AppendChild(contentElement)
+            messageElement.AppendChild(dateElement)
 
 
             ' Put first, so the newest message is the one MessageReader shows.
-            doc.DocumentElement.PrependChild(caseNode)
+            doc.DocumentElement.PrependChild(messageElement)
 
             doc.Save(AppDomain.CurrentDomain.BaseDirectory & "Message.msg")
         End If
