@@ -2,14 +2,14 @@ Module markup
     ''' <summary>
     ''' separated functions comment: if user add Markup to document or highlight a verse then this function save loc of these verses in "overlay" table 
     ''' </summary>
-    ''' <param name="translatename">translatename as number(byte)</param>
-    ''' <param name="Book">BEC</param>
-    ''' <param name="chapter">Bec</param>
-    ''' <param name="st">start verse</param>
-    ''' <param name="en">end verse</param>
+    ''' <param name="tabNumber">tab number of the translation, as a number (byte)</param>
+    ''' <param name="Book">book number</param>
+    ''' <param name="chapter">chapter number</param>
+    ''' <param name="st">character offset in the chapter text where the marked range starts</param>
+    ''' <param name="en">character offset in the chapter text where the marked range ends</param>
     ''' <param name="action">Type of Markup Addname of Function(1-n)as string(50) example "highlight"</param>
     ''' <remarks></remarks>
-    Public Sub SaveMarkup(ByVal translatename As Byte, ByVal Book As Integer, ByVal chapter As Integer, ByVal st As Integer, ByVal en As Integer, ByVal action As String)
+    Public Sub SaveMarkup(ByVal tabNumber As Byte, ByVal Book As Integer, ByVal chapter As Integer, ByVal st As Integer, ByVal en As Integer, ByVal action As String)
 
 
         Dim AdoCon As New ADODB.Connection
@@ -22,13 +22,13 @@ Module markup
         Try
             AdoCon.Open(ConPath)
             ' Single quotes in action are doubled so the text stays one SQL string literal.
-            strsql = " SELECT * FROM  Overlay where ( translatetab =" & translatename & ") And ( book =" & Book & ") And ( chapter =" & chapter & ") And ( st =" & st & ") And ( en =" & en & ") And ( action ='" & Replace(action, "'", "''") & "' ) "
+            strsql = " SELECT * FROM  Overlay where ( translatetab =" & tabNumber & ") And ( book =" & Book & ") And ( chapter =" & chapter & ") And ( st =" & st & ") And ( en =" & en & ") And ( action ='" & Replace(action, "'", "''") & "' ) "
             adorecset.Open(strsql, AdoCon, ADODB.CursorTypeEnum.adOpenKeyset, ADODB.LockTypeEnum.adLockOptimistic)
             ' A row is added only when all six columns match nothing, so saving the same markup
             ' twice stores one row.
             If adorecset.RecordCount = 0 Then
                 adorecset.AddNew()
-                adorecset.Fields("translatetab").Value = translatename
+                adorecset.Fields("translatetab").Value = tabNumber
                 adorecset.Fields("book").Value = Book
                 adorecset.Fields("chapter").Value = chapter
                 adorecset.Fields("st").Value = st
@@ -47,13 +47,13 @@ Module markup
     ''' <summary>
     ''' this function remove verse to Overlay Table if the different user select Remove command function
     ''' </summary>
-    ''' <param name="translatename">translatename as number(byte)</param>
-    ''' <param name="Book">BEC</param>
-    ''' <param name="chapter">Bec</param>
-    ''' <param name="st"> start verse</param>
-    ''' <param name="en"> end verse</param>
+    ''' <param name="tabNumber">tab number of the translation, as text</param>
+    ''' <param name="Book">book number</param>
+    ''' <param name="chapter">chapter number</param>
+    ''' <param name="st">character offset in the chapter text where the range starts</param>
+    ''' <param name="en">character offset in the chapter text where the range ends</param>
     ''' <remarks></remarks>
-    Public Sub DeleteMarkup(ByVal translatename As String, ByVal Book As Integer, ByVal chapter As Integer, ByVal st As Integer, ByVal en As Integer)
+    Public Sub DeleteMarkup(ByVal tabNumber As String, ByVal Book As Integer, ByVal chapter As Integer, ByVal st As Integer, ByVal en As Integer)
 
         Dim AdoCon As New ADODB.Connection
         Dim ConPath As String
@@ -66,7 +66,7 @@ Module markup
             AdoCon.Open(ConPath)
             ' Removes every markup of any action whose range lies inside st..en. For example st=3,
             ' en=7 removes 4-6 but not 2-5.
-            strsql = " Delete * FROM  Overlay where ( translatetab =" & Val(translatename) & ") And ( book =" & Book & ") And ( chapter =" & chapter & ") And ( st >=" & st & ") And ( en <=" & en & ")"
+            strsql = " Delete * FROM  Overlay where ( translatetab =" & Val(tabNumber) & ") And ( book =" & Book & ") And ( chapter =" & chapter & ") And ( st >=" & st & ") And ( en <=" & en & ")"
             adorecset.Open(strsql, AdoCon, ADODB.CursorTypeEnum.adOpenKeyset, ADODB.LockTypeEnum.adLockOptimistic)
         Finally
             If AdoCon.State = ADODB.ObjectStateEnum.adStateOpen Then AdoCon.Close()
