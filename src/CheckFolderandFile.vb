@@ -356,8 +356,8 @@ End Module
             Return res
         End Function
         Public Function bindCRF(book As Byte, chapter As Byte, verse As Byte) As String
-            Dim strvaysha As String
-            strvaysha = ""
+            Dim verseText As String
+            verseText = ""
 
             Dim con As Connection = New ConnectionClass
             Dim rs As New ADODB.Recordset
@@ -376,12 +376,12 @@ End Module
             For i = 1 To rs.RecordCount
                 ' Each row replaces the text rather than adding to it, so only the last match is
                 ' returned, with a trailing newline. No match gives "".
-                strvaysha = rs.Fields("Scripture").Value + vbNewLine
+                verseText = rs.Fields("Scripture").Value + vbNewLine
             Next
             rs.Close()
             con.Close()
             unlock(AppDomain.CurrentDomain.BaseDirectory + "brariren\" + folderpath(0) + "\" + biblefilename(0).FileName)
-            Return strvaysha
+            Return verseText
 
         End Function
     End Module
