@@ -316,11 +316,11 @@ Public Class TabDocReader
           ' This replaces the two characters backslash and n, not a line break, because VB string
           ' literals have no backslash escapes.
           retrievedData = Replace$(retrievedData, "\n", " ")
-          Dim Rnnn As New Run(vbCrLf & retrievedData & vbCrLf)
-          Rnnn.Foreground = Brushes.Blue
-          Rnnn.FontSize = "18"
-          Rnnn.FontWeight = FontWeights.Bold
-          paraScripture.Inlines.Add(Rnnn)
+          Dim subjectRun As New Run(vbCrLf & retrievedData & vbCrLf)
+          subjectRun.Foreground = Brushes.Blue
+          subjectRun.FontSize = "18"
+          subjectRun.FontWeight = FontWeights.Bold
+          paraScripture.Inlines.Add(subjectRun)
 
         End If
       End If
@@ -501,8 +501,8 @@ Public Class TabDocReader
       Dim link As Hyperlink = CType(sender, Hyperlink)
       fdRef(0).Blocks.Clear()
       Dim linkname As String = link.Name
-      Dim spv1() As String = linkname.Split("V")
-      BibleChapterandVerseInfo.Versenumber = spv1(1)
+      Dim nameParts() As String = linkname.Split("V")
+      BibleChapterandVerseInfo.Versenumber = nameParts(1)
 
       Dim cn As New ADODB.Connection
       Dim rs As New ADODB.Recordset
@@ -524,7 +524,7 @@ Public Class TabDocReader
       "bible.scripture as scripture " & _
       "FROM  Bible Inner Join   " & tbname & "  On   " & _
                                         "bible.book = " & tbname & ".crfbook and  bible.chapter = " & tbname & ".crfchapter and  bible.verse = " & tbname & ".crfverse " & _
-     "where  ( srcBook =" & CInt(BibleChapterandVerseInfo.Booknumber) & ") And ( srcChapter =" & CInt(BibleChapterandVerseInfo.Bookchapter) & " )  And ( srcVerse =" & CInt(spv1(1)) & " ) " & _
+     "where  ( srcBook =" & CInt(BibleChapterandVerseInfo.Booknumber) & ") And ( srcChapter =" & CInt(BibleChapterandVerseInfo.Bookchapter) & " )  And ( srcVerse =" & CInt(nameParts(1)) & " ) " & _
      "order by " & tbname & ".srcBook , " & tbname & ".srcChapter , " & tbname & ".srcVerse, " & tbname & ".crfBook, " & tbname & ".crfChapter, " & tbname & ".crfVerse "
 
       With rs
@@ -534,8 +534,8 @@ Public Class TabDocReader
       paraBook.TextAlignment = TextAlignment.Center
       paraBook.Foreground = Brushes.Red
       paraBook.FontSize = "18"
-      paraBook.Inlines.Add(BibleChapterandVerseInfo.NameBook_Fa(BibleChapterandVerseInfo.Booknumber) & " " & "فصل" & " " & BibleChapterandVerseInfo.Bookchapter & " " & "آیه" & " " & spv1(1))
-      rPan(0).Header = "آیات مرتبط به " & BibleChapterandVerseInfo.NameBook_Fa(BibleChapterandVerseInfo.Booknumber) & " " & "فصل" & " " & BibleChapterandVerseInfo.Bookchapter & " " & "آیه" & " " & spv1(1)
+      paraBook.Inlines.Add(BibleChapterandVerseInfo.NameBook_Fa(BibleChapterandVerseInfo.Booknumber) & " " & "فصل" & " " & BibleChapterandVerseInfo.Bookchapter & " " & "آیه" & " " & nameParts(1))
+      rPan(0).Header = "آیات مرتبط به " & BibleChapterandVerseInfo.NameBook_Fa(BibleChapterandVerseInfo.Booknumber) & " " & "فصل" & " " & BibleChapterandVerseInfo.Bookchapter & " " & "آیه" & " " & nameParts(1)
       fdRef(0).Blocks.Add(paraBook)
 
       If rs.RecordCount = 0 Then
@@ -604,8 +604,8 @@ Public Class TabDocReader
     Try
       Dim Link As Hyperlink = CType(sender, Hyperlink)
       Dim namelink As String = Link.Name
-      Dim spv1() As String = namelink.Split("V")
-      BibleChapterandVerseInfo.Versenumber = spv1(1)
+      Dim nameParts() As String = namelink.Split("V")
+      BibleChapterandVerseInfo.Versenumber = nameParts(1)
       Dim cn As New ADODB.Connection
       Dim rs As New ADODB.Recordset
       Dim sql As String = String.Empty
@@ -680,13 +680,13 @@ Public Class TabDocReader
   ''' </summary>
   Public Sub refrenceload(sender As Object, e As System.Windows.RoutedEventArgs)
     On Error Resume Next
-    Dim h As Hyperlink = CType(sender, Hyperlink)
+    Dim link As Hyperlink = CType(sender, Hyperlink)
 
-    Dim str As String = h.Name
-    Dim spvt() As String = str.Split("v")
-    BibleChapterandVerseInfo.Booknumber = spvt(1)
-    BibleChapterandVerseInfo.Bookchapter = spvt(2)
-    BibleChapterandVerseInfo.Versenumber = spvt(3)
+    Dim str As String = link.Name
+    Dim nameParts() As String = str.Split("v")
+    BibleChapterandVerseInfo.Booknumber = nameParts(1)
+    BibleChapterandVerseInfo.Bookchapter = nameParts(2)
+    BibleChapterandVerseInfo.Versenumber = nameParts(3)
     Dim tabNumber As Byte = giveTab()
     ' A tab number of 0 is treated as tab 1, so fd is indexed from 0 rather than -1.
     If tabNumber = 0 Then tabNumber = 1
@@ -705,10 +705,10 @@ Public Class TabDocReader
   ''' </summary>
   Public Sub loadtopbottom(sender As Object, e As System.Windows.RoutedEventArgs)
     Try
-      Dim h As Hyperlink = CType(sender, Hyperlink)
-      Dim str As String = h.Name
-      Dim spvt() As String = str.Split("V")
-      BibleChapterandVerseInfo.Bookchapter = spvt(1)
+      Dim link As Hyperlink = CType(sender, Hyperlink)
+      Dim str As String = link.Name
+      Dim nameParts() As String = str.Split("V")
+      BibleChapterandVerseInfo.Bookchapter = nameParts(1)
       BibleChapterandVerseInfo.Versenumber = 1
       Dim tabNumber As Byte = giveTab()
       If tabNumber = 0 Then tabNumber = 1
