@@ -95,12 +95,12 @@ Public Class TabDocReader
 
     For i = 1 To rs.RecordCount
       Dim MyTextSelection = Reader.Selection
-      Dim MyTextRange = Reader.Document.ContentStart
+      Dim contentStart = Reader.Document.ContentStart
       ' Stored offsets are shifted back by two before lookup, and the range length is en minus st.
       ' For st = 10 and en = 15 the range runs from counted offset 8 to 13.
-      Dim MyTextPointer1 = GetPoint(MyTextRange, rs.Fields("st").Value - 2)
+      Dim MyTextPointer1 = GetPoint(contentStart, rs.Fields("st").Value - 2)
       Dim charcount As Integer = rs.Fields("en").Value - rs.Fields("st").Value
-      Dim MyTextPointer2 = GetPoint(MyTextRange, ((rs.Fields("st").Value - 2) + charcount))
+      Dim MyTextPointer2 = GetPoint(contentStart, ((rs.Fields("st").Value - 2) + charcount))
       MyTextSelection.Select(MyTextPointer1, MyTextPointer2)
       ' Only these exact action names have an effect. Any other value leaves the range unformatted
       ' and the loop moves on.
@@ -136,10 +136,10 @@ Public Class TabDocReader
     ' st and en are both still zero here, so this selects an empty range at the content start and
     ' leaves none of the formatted runs selected.
     Dim MyTextSelectionnewfont = Reader.Selection
-    Dim MyTextRangenewfont = Reader.Document.ContentStart
-    Dim MyTextPointerst = GetPoint(MyTextRangenewfont, st)
+    Dim contentStartNewFont = Reader.Document.ContentStart
+    Dim MyTextPointerst = GetPoint(contentStartNewFont, st)
     Dim countcharnonbold As Integer = en - st
-    Dim MyTextPointeren = GetPoint(MyTextRangenewfont, st + countcharnonbold)
+    Dim MyTextPointeren = GetPoint(contentStartNewFont, st + countcharnonbold)
     MyTextSelectionnewfont.Select(MyTextPointerst, MyTextPointeren)
     rs.Close()
     cn.Close()
@@ -644,16 +644,16 @@ Public Class TabDocReader
         Else
           Dim paragrraph As New Paragraph
           If biblefilename(a).lan = "r" Then
-            Dim btn As New Run(biblefilename(a).TabName)
+            Dim translationNameRun As New Run(biblefilename(a).TabName)
             paragrraph.FlowDirection = FlowDirection.RightToLeft
-            btn.Foreground = Brushes.Red
-            paragrraph.Inlines.Add(btn)
+            translationNameRun.Foreground = Brushes.Red
+            paragrraph.Inlines.Add(translationNameRun)
             paragrraph.Inlines.Add(vbCr & Trim(ChangeWord(rs.Fields("scripture").Value)))
           Else
-            Dim btn As New Run(biblefilename(a).TabName)
+            Dim translationNameRun As New Run(biblefilename(a).TabName)
             paragrraph.FlowDirection = FlowDirection.LeftToRight
-            btn.Foreground = Brushes.Red
-            paragrraph.Inlines.Add(btn)
+            translationNameRun.Foreground = Brushes.Red
+            paragrraph.Inlines.Add(translationNameRun)
             paragrraph.Inlines.Add(vbCr & Trim(ChangeWord(rs.Fields("scripture").Value)))
           End If
           paragrraph.LineHeight = 1
@@ -860,16 +860,16 @@ Public Class TabDocReader
         Else
           Dim paragrraph As New Paragraph
           If biblefilename(a).lan = "r" Then
-            Dim btn As New Run(biblefilename(a).TabName)
+            Dim translationNameRun As New Run(biblefilename(a).TabName)
             paragrraph.FlowDirection = FlowDirection.RightToLeft
-            btn.Foreground = Brushes.Red
-            paragrraph.Inlines.Add(btn)
+            translationNameRun.Foreground = Brushes.Red
+            paragrraph.Inlines.Add(translationNameRun)
             paragrraph.Inlines.Add(vbCr & Trim(ChangeWord(rs.Fields("scripture").Value)))
           Else
-            Dim btn As New Run(biblefilename(a).TabName)
+            Dim translationNameRun As New Run(biblefilename(a).TabName)
             paragrraph.FlowDirection = FlowDirection.LeftToRight
-            btn.Foreground = Brushes.Red
-            paragrraph.Inlines.Add(btn)
+            translationNameRun.Foreground = Brushes.Red
+            paragrraph.Inlines.Add(translationNameRun)
             paragrraph.Inlines.Add(vbCr & Trim(ChangeWord(rs.Fields("scripture").Value)))
           End If
           paragrraph.LineHeight = 1
