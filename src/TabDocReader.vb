@@ -611,8 +611,8 @@ Public Class TabDocReader
       Dim sql As String = String.Empty
       Dim conStr As String = String.Empty
 
-      Dim numbertab As Integer
-      numbertab = LBound(biblefilename)
+      Dim firstIndex As Integer
+      firstIndex = LBound(biblefilename)
       Dim limit As Integer
       limit = UBound(biblefilename)
 
@@ -629,7 +629,7 @@ Public Class TabDocReader
       ' The loop stops one short of UBound, so the last entry of biblefilename is never read here.
       ' A translation with no row for the verse adds nothing, and only the first matching row is
       ' shown.
-      For a = numbertab To (limit - 1)
+      For a = firstIndex To (limit - 1)
         unlock(AppDomain.CurrentDomain.BaseDirectory & "brariren\" & folderpath(0) & "\" & biblefilename(a).FileName)
         conStr = "PROVIDER=Microsoft.Jet.OLEDB.4.0;DATA SOURCE=" & AppDomain.CurrentDomain.BaseDirectory & "brariren\" & folderpath(0) & "\" & biblefilename(a).FileName
         cn.Open(conStr)
@@ -831,8 +831,8 @@ Public Class TabDocReader
       Dim rs As New ADODB.Recordset
       Dim sql As String = String.Empty
       Dim conStr As String = String.Empty
-      Dim numbertab As Integer
-      numbertab = LBound(biblefilename)
+      Dim firstIndex As Integer
+      firstIndex = LBound(biblefilename)
       Dim limit As Integer
       limit = UBound(biblefilename)
 
@@ -844,7 +844,7 @@ Public Class TabDocReader
       rPan(1).Header = "مقایسه " & " " & BibleChapterandVerseInfo.NameBook_Fa(BibleChapterandVerseInfo.Booknumber) & " " & "فصل" & " " & BibleChapterandVerseInfo.Bookchapter & " " & "آیه" & " " & BibleChapterandVerseInfo.Versenumber & " " & "در تمامی ترجمه‌ها" & " "
       fdRef(1).Blocks.Add(paraBook)
 
-      For a = numbertab To (limit - 1)
+      For a = firstIndex To (limit - 1)
         unlock(AppDomain.CurrentDomain.BaseDirectory & "brariren\" & folderpath(0) & "\" & biblefilename(a).FileName)
         conStr = "PROVIDER=Microsoft.Jet.OLEDB.4.0;DATA SOURCE=" & AppDomain.CurrentDomain.BaseDirectory & "brariren\" & folderpath(0) & "\" & biblefilename(a).FileName
         cn.Open(conStr)
