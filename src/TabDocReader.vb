@@ -95,12 +95,12 @@ Public Class TabDocReader
 
     For i = 1 To rs.RecordCount
       Dim MyTextSelection = Reader.Selection
-      Dim MyTextRange = Reader.Document.ContentStart
+      Dim contentStart = Reader.Document.ContentStart
       ' Stored offsets are shifted back by two before lookup, and the range length is en minus st.
       ' For st = 10 and en = 15 the range runs from counted offset 8 to 13.
-      Dim MyTextPointer1 = GetPoint(MyTextRange, rs.Fields("st").Value - 2)
+      Dim MyTextPointer1 = GetPoint(contentStart, rs.Fields("st").Value - 2)
       Dim charcount As Integer = rs.Fields("en").Value - rs.Fields("st").Value
-      Dim MyTextPointer2 = GetPoint(MyTextRange, ((rs.Fields("st").Value - 2) + charcount))
+      Dim MyTextPointer2 = GetPoint(contentStart, ((rs.Fields("st").Value - 2) + charcount))
       MyTextSelection.Select(MyTextPointer1, MyTextPointer2)
       ' Only these exact action names have an effect. Any other value leaves the range unformatted
       ' and the loop moves on.
@@ -136,10 +136,10 @@ Public Class TabDocReader
     ' st and en are both still zero here, so this selects an empty range at the content start and
     ' leaves none of the formatted runs selected.
     Dim MyTextSelectionnewfont = Reader.Selection
-    Dim MyTextRangenewfont = Reader.Document.ContentStart
-    Dim MyTextPointerst = GetPoint(MyTextRangenewfont, st)
+    Dim contentStartNewFont = Reader.Document.ContentStart
+    Dim MyTextPointerst = GetPoint(contentStartNewFont, st)
     Dim countcharnonbold As Integer = en - st
-    Dim MyTextPointeren = GetPoint(MyTextRangenewfont, st + countcharnonbold)
+    Dim MyTextPointeren = GetPoint(contentStartNewFont, st + countcharnonbold)
     MyTextSelectionnewfont.Select(MyTextPointerst, MyTextPointeren)
     rs.Close()
     cn.Close()
@@ -316,11 +316,11 @@ Public Class TabDocReader
           ' This replaces the two characters backslash and n, not a line break, because VB string
           ' literals have no backslash escapes.
           retrievedData = Replace$(retrievedData, "\n", " ")
-          Dim Rnnn As New Run(vbCrLf & retrievedData & vbCrLf)
-          Rnnn.Foreground = Brushes.Blue
-          Rnnn.FontSize = "18"
-          Rnnn.FontWeight = FontWeights.Bold
-          paraScripture.Inlines.Add(Rnnn)
+          Dim subjectRun As New Run(vbCrLf & retrievedData & vbCrLf)
+          subjectRun.Foreground = Brushes.Blue
+          subjectRun.FontSize = "18"
+          subjectRun.FontWeight = FontWeights.Bold
+          paraScripture.Inlines.Add(subjectRun)
 
         End If
       End If
@@ -501,8 +501,8 @@ Public Class TabDocReader
       Dim link As Hyperlink = CType(sender, Hyperlink)
       fdRef(0).Blocks.Clear()
       Dim linkname As String = link.Name
-      Dim spv1() As String = linkname.Split("V")
-      BibleChapterandVerseInfo.Versenumber = spv1(1)
+      Dim nameParts() As String = linkname.Split("V")
+      BibleChapterandVerseInfo.Versenumber = nameParts(1)
 
       Dim cn As New ADODB.Connection
       Dim rs As New ADODB.Recordset
@@ -524,7 +524,7 @@ Public Class TabDocReader
       "bible.scripture as scripture " & _
       "FROM  Bible Inner Join   " & tbname & "  On   " & _
                                         "bible.book = " & tbname & ".crfbook and  bible.chapter = " & tbname & ".crfchapter and  bible.verse = " & tbname & ".crfverse " & _
-     "where  ( srcBook =" & CInt(BibleChapterandVerseInfo.Booknumber) & ") And ( srcChapter =" & CInt(BibleChapterandVerseInfo.Bookchapter) & " )  And ( srcVerse =" & CInt(spv1(1)) & " ) " & _
+     "where  ( srcBook =" & CInt(BibleChapterandVerseInfo.Booknumber) & ") And ( srcChapter =" & CInt(BibleChapterandVerseInfo.Bookchapter) & " )  And ( srcVerse =" & CInt(nameParts(1)) & " ) " & _
      "order by " & tbname & ".srcBook , " & tbname & ".srcChapter , " & tbname & ".srcVerse, " & tbname & ".crfBook, " & tbname & ".crfChapter, " & tbname & ".crfVerse "
 
       With rs
@@ -534,8 +534,8 @@ Public Class TabDocReader
       paraBook.TextAlignment = TextAlignment.Center
       paraBook.Foreground = Brushes.Red
       paraBook.FontSize = "18"
-      paraBook.Inlines.Add(BibleChapterandVerseInfo.NameBook_Fa(BibleChapterandVerseInfo.Booknumber) & " " & "فصل" & " " & BibleChapterandVerseInfo.Bookchapter & " " & "آیه" & " " & spv1(1))
-      rPan(0).Header = "آیات مرتبط به " & BibleChapterandVerseInfo.NameBook_Fa(BibleChapterandVerseInfo.Booknumber) & " " & "فصل" & " " & BibleChapterandVerseInfo.Bookchapter & " " & "آیه" & " " & spv1(1)
+      paraBook.Inlines.Add(BibleChapterandVerseInfo.NameBook_Fa(BibleChapterandVerseInfo.Booknumber) & " " & "فصل" & " " & BibleChapterandVerseInfo.Bookchapter & " " & "آیه" & " " & nameParts(1))
+      rPan(0).Header = "آیات مرتبط به " & BibleChapterandVerseInfo.NameBook_Fa(BibleChapterandVerseInfo.Booknumber) & " " & "فصل" & " " & BibleChapterandVerseInfo.Bookchapter & " " & "آیه" & " " & nameParts(1)
       fdRef(0).Blocks.Add(paraBook)
 
       If rs.RecordCount = 0 Then
@@ -604,15 +604,15 @@ Public Class TabDocReader
     Try
       Dim Link As Hyperlink = CType(sender, Hyperlink)
       Dim namelink As String = Link.Name
-      Dim spv1() As String = namelink.Split("V")
-      BibleChapterandVerseInfo.Versenumber = spv1(1)
+      Dim nameParts() As String = namelink.Split("V")
+      BibleChapterandVerseInfo.Versenumber = nameParts(1)
       Dim cn As New ADODB.Connection
       Dim rs As New ADODB.Recordset
       Dim sql As String = String.Empty
       Dim conStr As String = String.Empty
 
-      Dim numbertab As Integer
-      numbertab = LBound(biblefilename)
+      Dim firstIndex As Integer
+      firstIndex = LBound(biblefilename)
       Dim limit As Integer
       limit = UBound(biblefilename)
 
@@ -629,7 +629,7 @@ Public Class TabDocReader
       ' The loop stops one short of UBound, so the last entry of biblefilename is never read here.
       ' A translation with no row for the verse adds nothing, and only the first matching row is
       ' shown.
-      For a = numbertab To (limit - 1)
+      For a = firstIndex To (limit - 1)
         unlock(AppDomain.CurrentDomain.BaseDirectory & "brariren\" & folderpath(0) & "\" & biblefilename(a).FileName)
         conStr = "PROVIDER=Microsoft.Jet.OLEDB.4.0;DATA SOURCE=" & AppDomain.CurrentDomain.BaseDirectory & "brariren\" & folderpath(0) & "\" & biblefilename(a).FileName
         cn.Open(conStr)
@@ -644,16 +644,16 @@ Public Class TabDocReader
         Else
           Dim paragrraph As New Paragraph
           If biblefilename(a).lan = "r" Then
-            Dim btn As New Run(biblefilename(a).TabName)
+            Dim translationNameRun As New Run(biblefilename(a).TabName)
             paragrraph.FlowDirection = FlowDirection.RightToLeft
-            btn.Foreground = Brushes.Red
-            paragrraph.Inlines.Add(btn)
+            translationNameRun.Foreground = Brushes.Red
+            paragrraph.Inlines.Add(translationNameRun)
             paragrraph.Inlines.Add(vbCr & Trim(ChangeWord(rs.Fields("scripture").Value)))
           Else
-            Dim btn As New Run(biblefilename(a).TabName)
+            Dim translationNameRun As New Run(biblefilename(a).TabName)
             paragrraph.FlowDirection = FlowDirection.LeftToRight
-            btn.Foreground = Brushes.Red
-            paragrraph.Inlines.Add(btn)
+            translationNameRun.Foreground = Brushes.Red
+            paragrraph.Inlines.Add(translationNameRun)
             paragrraph.Inlines.Add(vbCr & Trim(ChangeWord(rs.Fields("scripture").Value)))
           End If
           paragrraph.LineHeight = 1
@@ -680,13 +680,13 @@ Public Class TabDocReader
   ''' </summary>
   Public Sub refrenceload(sender As Object, e As System.Windows.RoutedEventArgs)
     On Error Resume Next
-    Dim h As Hyperlink = CType(sender, Hyperlink)
+    Dim link As Hyperlink = CType(sender, Hyperlink)
 
-    Dim str As String = h.Name
-    Dim spvt() As String = str.Split("v")
-    BibleChapterandVerseInfo.Booknumber = spvt(1)
-    BibleChapterandVerseInfo.Bookchapter = spvt(2)
-    BibleChapterandVerseInfo.Versenumber = spvt(3)
+    Dim str As String = link.Name
+    Dim nameParts() As String = str.Split("v")
+    BibleChapterandVerseInfo.Booknumber = nameParts(1)
+    BibleChapterandVerseInfo.Bookchapter = nameParts(2)
+    BibleChapterandVerseInfo.Versenumber = nameParts(3)
     Dim tabNumber As Byte = giveTab()
     ' A tab number of 0 is treated as tab 1, so fd is indexed from 0 rather than -1.
     If tabNumber = 0 Then tabNumber = 1
@@ -705,10 +705,10 @@ Public Class TabDocReader
   ''' </summary>
   Public Sub loadtopbottom(sender As Object, e As System.Windows.RoutedEventArgs)
     Try
-      Dim h As Hyperlink = CType(sender, Hyperlink)
-      Dim str As String = h.Name
-      Dim spvt() As String = str.Split("V")
-      BibleChapterandVerseInfo.Bookchapter = spvt(1)
+      Dim link As Hyperlink = CType(sender, Hyperlink)
+      Dim str As String = link.Name
+      Dim nameParts() As String = str.Split("V")
+      BibleChapterandVerseInfo.Bookchapter = nameParts(1)
       BibleChapterandVerseInfo.Versenumber = 1
       Dim tabNumber As Byte = giveTab()
       If tabNumber = 0 Then tabNumber = 1
@@ -831,8 +831,8 @@ Public Class TabDocReader
       Dim rs As New ADODB.Recordset
       Dim sql As String = String.Empty
       Dim conStr As String = String.Empty
-      Dim numbertab As Integer
-      numbertab = LBound(biblefilename)
+      Dim firstIndex As Integer
+      firstIndex = LBound(biblefilename)
       Dim limit As Integer
       limit = UBound(biblefilename)
 
@@ -844,7 +844,7 @@ Public Class TabDocReader
       rPan(1).Header = "مقایسه " & " " & BibleChapterandVerseInfo.NameBook_Fa(BibleChapterandVerseInfo.Booknumber) & " " & "فصل" & " " & BibleChapterandVerseInfo.Bookchapter & " " & "آیه" & " " & BibleChapterandVerseInfo.Versenumber & " " & "در تمامی ترجمه‌ها" & " "
       fdRef(1).Blocks.Add(paraBook)
 
-      For a = numbertab To (limit - 1)
+      For a = firstIndex To (limit - 1)
         unlock(AppDomain.CurrentDomain.BaseDirectory & "brariren\" & folderpath(0) & "\" & biblefilename(a).FileName)
         conStr = "PROVIDER=Microsoft.Jet.OLEDB.4.0;DATA SOURCE=" & AppDomain.CurrentDomain.BaseDirectory & "brariren\" & folderpath(0) & "\" & biblefilename(a).FileName
         cn.Open(conStr)
@@ -860,16 +860,16 @@ Public Class TabDocReader
         Else
           Dim paragrraph As New Paragraph
           If biblefilename(a).lan = "r" Then
-            Dim btn As New Run(biblefilename(a).TabName)
+            Dim translationNameRun As New Run(biblefilename(a).TabName)
             paragrraph.FlowDirection = FlowDirection.RightToLeft
-            btn.Foreground = Brushes.Red
-            paragrraph.Inlines.Add(btn)
+            translationNameRun.Foreground = Brushes.Red
+            paragrraph.Inlines.Add(translationNameRun)
             paragrraph.Inlines.Add(vbCr & Trim(ChangeWord(rs.Fields("scripture").Value)))
           Else
-            Dim btn As New Run(biblefilename(a).TabName)
+            Dim translationNameRun As New Run(biblefilename(a).TabName)
             paragrraph.FlowDirection = FlowDirection.LeftToRight
-            btn.Foreground = Brushes.Red
-            paragrraph.Inlines.Add(btn)
+            translationNameRun.Foreground = Brushes.Red
+            paragrraph.Inlines.Add(translationNameRun)
             paragrraph.Inlines.Add(vbCr & Trim(ChangeWord(rs.Fields("scripture").Value)))
           End If
           paragrraph.LineHeight = 1
