@@ -14,12 +14,12 @@ Partial Public Class Main
     Inherits System.Windows.Window
 
     ''' <summary>
-    ''' Builds the compare view for the current book and chapter in TextParallel. t is the number of
+    ''' Builds the compare view for the current book and chapter in TextParallel. translationCount is the number of
     ''' translations to show. A value of 1 writes the chapter as running text. Values 2 to 5 build a
     ''' table with one column per translation, taken in order from Parallel1 to Parallel5. Any other
     ''' value adds only the title and the credit line.
     ''' </summary>
-    Public Sub CreateParallelTableb(ByRef t As Byte)
+    Public Sub CreateParallelTableb(ByRef translationCount As Byte)
         ' With On Error Resume Next, any failing statement is skipped and the next one runs. A
         ' database that will not open or a missing field leaves gaps in the output instead of
         ' stopping the method, and the credit paragraph at the end is still added.
@@ -32,12 +32,12 @@ Partial Public Class Main
         Dim rs2 As New RecordsetClass
         Dim rs3 As New RecordsetClass
         Dim rs4 As New RecordsetClass
-        Dim cs, rCB As String
+        Dim cs, connectionString As String
         Dim myRun, run As Run
         Dim myHyperlink As Hyperlink
         Dim titlePara As Paragraph
         cs = String.Empty
-        rCB = String.Empty
+        connectionString = String.Empty
         titlePara = New Paragraph
         ' The title is the Persian book name followed by the chapter number from Str, which adds a
         ' leading space, so chapter 3 gives " 3". The title is added before any database is
@@ -46,14 +46,14 @@ Partial Public Class Main
         titlePara.TextAlignment = TextAlignment.Center
         titlePara.Inlines.Add(run)
         TextParallel.Blocks.Add(titlePara)
-        Select Case t
+        Select Case translationCount
             Case 1
                 ' EncryptFile.unlock is called on the file before Jet opens it and again after its
                 ' connection is closed. Every database opened in this method follows the same
                 ' bracket.
                 EncryptFile.unlock(AppDomain.CurrentDomain.BaseDirectory & "brariren\" & CheckFolderandFile.folderpath(0) & "\" & CheckFolderandFile.biblefilename(Parallel1.SelectedIndex).FileName)
-                rCB = "PROVIDER=Microsoft.Jet.OLEDB.4.0;DATA SOURCE=" & AppDomain.CurrentDomain.BaseDirectory & "brariren\" & CheckFolderandFile.folderpath(0) & "\" & CheckFolderandFile.biblefilename(Parallel1.SelectedIndex).FileName
-                cn6.Open(rCB, "", "", ADODB.ConnectOptionEnum.adConnectUnspecified)
+                connectionString = "PROVIDER=Microsoft.Jet.OLEDB.4.0;DATA SOURCE=" & AppDomain.CurrentDomain.BaseDirectory & "brariren\" & CheckFolderandFile.folderpath(0) & "\" & CheckFolderandFile.biblefilename(Parallel1.SelectedIndex).FileName
+                cn6.Open(connectionString, "", "", ADODB.ConnectOptionEnum.adConnectUnspecified)
                 ' CInt(Val(...)) puts a plain number into the SQL text. Val reads leading digits
                 ' only, so "12a" gives 12, and a non-numeric value gives 0, which matches no book
                 ' and yields an empty chapter. Ordering by verse fixes the order in which verses
@@ -65,8 +65,8 @@ Partial Public Class Main
                     .Open(cs, cn6, ADODB.CursorTypeEnum.adOpenKeyset, ADODB.LockTypeEnum.adLockOptimistic)
                 End With
                 Dim i1 As Integer
-                Dim MM As Paragraph
-                MM = New Paragraph
+                Dim chapterParagraph As Paragraph
+                chapterParagraph = New Paragraph
                 For i1 = 1 To rs.RecordCount
                     ' Str puts a leading space before a positive number, so verse 7 shows as " 7".
                     myRun = New Run(Str(rs.Fields.Item("Verse").Value))
@@ -76,7 +76,7 @@ Partial Public Class Main
                     ' prefixed with V. Verse 12 becomes "V12".
                     myHyperlink.Name = Trim("V" + Trim(rs.Fields.Item("Verse").Value.ToString))
                     AddHandler myHyperlink.Click, AddressOf Addreference
-                    MM.Inlines.Add(myHyperlink)
+                    chapterParagraph.Inlines.Add(myHyperlink)
                     ' Verse2 is optional. An empty value means the record has no second verse
                     ' label.
                     If Len(rs.Fields.Item("Verse2").Value.ToString) <> 0 Then
@@ -92,7 +92,7 @@ Partial Public Class Main
                         Dim str As String = Replace(rs.Fields.Item("Verse2").Value.ToString, " ", "")
                         str = Replace(str, "-", "")
                         myHyperlink2.Name = Trim("V" + Trim(str))
-                        MM.Inlines.Add(myHyperlink2)
+                        chapterParagraph.Inlines.Add(myHyperlink2)
 
                     End If
 
@@ -105,13 +105,13 @@ Partial Public Class Main
                     ' Each verse ends with vbCr inside one paragraph, so the chapter reads as one
                     ' block with a line break per verse. Three spaces separate the verse number
                     ' from its text.
-                    MM.Inlines.Add("   " + Trim(cs) + vbCr)
+                    chapterParagraph.Inlines.Add("   " + Trim(cs) + vbCr)
 
                     rs.MoveNext()
                 Next
                 ' When the chapter has no records, the loop does not run and this paragraph stays
                 ' empty, leaving only the title.
-                TextParallel.Blocks.Add(MM)
+                TextParallel.Blocks.Add(chapterParagraph)
 
                 ' In running-text mode the direction of the whole document follows the single
                 ' translation. Arial is set only for left-to-right texts.
@@ -128,11 +128,11 @@ Partial Public Class Main
                 EncryptFile.unlock(AppDomain.CurrentDomain.BaseDirectory & "brariren\" & CheckFolderandFile.folderpath(0) & "\" & CheckFolderandFile.biblefilename(Parallel1.SelectedIndex).FileName)
             Case 2
                 EncryptFile.unlock(AppDomain.CurrentDomain.BaseDirectory & "brariren\" & CheckFolderandFile.folderpath(0) & "\" & CheckFolderandFile.biblefilename(Parallel1.SelectedIndex).FileName)
-                rCB = "PROVIDER=Microsoft.Jet.OLEDB.4.0;DATA SOURCE=" & AppDomain.CurrentDomain.BaseDirectory & "brariren\" & CheckFolderandFile.folderpath(0) & "\" & CheckFolderandFile.biblefilename(Parallel1.SelectedIndex).FileName
+                connectionString = "PROVIDER=Microsoft.Jet.OLEDB.4.0;DATA SOURCE=" & AppDomain.CurrentDomain.BaseDirectory & "brariren\" & CheckFolderandFile.folderpath(0) & "\" & CheckFolderandFile.biblefilename(Parallel1.SelectedIndex).FileName
                 ' In the table cases the first translation uses cn7 and rs, and the second uses
                 ' cn6 and rs1. Keep each connection paired with its recordset and file when
                 ' closing below.
-                cn7.Open(rCB, "", "", ADODB.ConnectOptionEnum.adConnectUnspecified)
+                cn7.Open(connectionString, "", "", ADODB.ConnectOptionEnum.adConnectUnspecified)
                 cs = " SELECT * FROM  Bible where ( Book =" & CInt(Val(BibleChapterandVerseInfo.Booknumber)) & ") And ( Chapter =" & CInt(Val(BibleChapterandVerseInfo.Bookchapter)) & " ) order by book , chapter , verse "
                 With rs
                     .Open(cs, cn7, ADODB.CursorTypeEnum.adOpenKeyset, ADODB.LockTypeEnum.adLockOptimistic)
@@ -140,8 +140,8 @@ Partial Public Class Main
                 ' Parallel2 to Parallel5 are read with SelectedIndex - 1, so their item k maps to
                 ' biblefilename(k - 1). Parallel1 maps to biblefilename by its own index.
                 EncryptFile.unlock(AppDomain.CurrentDomain.BaseDirectory & "brariren\" & CheckFolderandFile.folderpath(0) & "\" & CheckFolderandFile.biblefilename(Parallel2.SelectedIndex - 1).FileName)
-                rCB = "PROVIDER=Microsoft.Jet.OLEDB.4.0;DATA SOURCE=" & AppDomain.CurrentDomain.BaseDirectory & "brariren\" & CheckFolderandFile.folderpath(0) & "\" & CheckFolderandFile.biblefilename(Parallel2.SelectedIndex - 1).FileName
-                cn6.Open(rCB, "", "", ADODB.ConnectOptionEnum.adConnectUnspecified)
+                connectionString = "PROVIDER=Microsoft.Jet.OLEDB.4.0;DATA SOURCE=" & AppDomain.CurrentDomain.BaseDirectory & "brariren\" & CheckFolderandFile.folderpath(0) & "\" & CheckFolderandFile.biblefilename(Parallel2.SelectedIndex - 1).FileName
+                cn6.Open(connectionString, "", "", ADODB.ConnectOptionEnum.adConnectUnspecified)
                 cs = " SELECT * FROM  Bible where ( Book =" & CInt(Val(BibleChapterandVerseInfo.Booknumber)) & ") And ( Chapter =" & CInt(Val(BibleChapterandVerseInfo.Bookchapter)) & " ) order by book , chapter , verse "
                 With rs1
                     .Open(cs, cn6, ADODB.CursorTypeEnum.adOpenKeyset, ADODB.LockTypeEnum.adLockOptimistic)
@@ -151,7 +151,7 @@ Partial Public Class Main
 
                 ' There is one column per translation, so column k holds translation k + 1 under
                 ' its header.
-                For i2 = 1 To t
+                For i2 = 1 To translationCount
                     table.Columns.Add(New TableColumn())
                 Next i2
                 table.RowGroups.Add(New TableRowGroup())
@@ -250,26 +250,26 @@ Partial Public Class Main
                 EncryptFile.unlock(AppDomain.CurrentDomain.BaseDirectory & "brariren\" & CheckFolderandFile.folderpath(0) & "\" & CheckFolderandFile.biblefilename(Parallel2.SelectedIndex - 1).FileName)
             Case 3
                 EncryptFile.unlock(AppDomain.CurrentDomain.BaseDirectory & "brariren\" & CheckFolderandFile.folderpath(0) & "\" & CheckFolderandFile.biblefilename(Parallel1.SelectedIndex).FileName)
-                rCB = "PROVIDER=Microsoft.Jet.OLEDB.4.0;DATA SOURCE=" & AppDomain.CurrentDomain.BaseDirectory & "brariren\" & CheckFolderandFile.folderpath(0) & "\" & CheckFolderandFile.biblefilename(Parallel1.SelectedIndex).FileName
+                connectionString = "PROVIDER=Microsoft.Jet.OLEDB.4.0;DATA SOURCE=" & AppDomain.CurrentDomain.BaseDirectory & "brariren\" & CheckFolderandFile.folderpath(0) & "\" & CheckFolderandFile.biblefilename(Parallel1.SelectedIndex).FileName
                 ' The first translation again uses cn7 and rs, the second cn6 and rs1, and the
                 ' third cn8 and rs2.
-                cn7.Open(rCB, "", "", ADODB.ConnectOptionEnum.adConnectUnspecified)
+                cn7.Open(connectionString, "", "", ADODB.ConnectOptionEnum.adConnectUnspecified)
                 cs = " SELECT * FROM  Bible where ( Book =" & CInt(Val(BibleChapterandVerseInfo.Booknumber)) & ") And ( Chapter =" & CInt(Val(BibleChapterandVerseInfo.Bookchapter)) & " ) order by book , chapter , verse "
                 With rs
                     .Open(cs, cn7, ADODB.CursorTypeEnum.adOpenKeyset, ADODB.LockTypeEnum.adLockOptimistic)
                 End With
 
                 EncryptFile.unlock(AppDomain.CurrentDomain.BaseDirectory & "brariren\" & CheckFolderandFile.folderpath(0) & "\" & CheckFolderandFile.biblefilename(Parallel2.SelectedIndex - 1).FileName)
-                rCB = "PROVIDER=Microsoft.Jet.OLEDB.4.0;DATA SOURCE=" & AppDomain.CurrentDomain.BaseDirectory & "brariren\" & CheckFolderandFile.folderpath(0) & "\" & CheckFolderandFile.biblefilename(Parallel2.SelectedIndex - 1).FileName
-                cn6.Open(rCB, "", "", ADODB.ConnectOptionEnum.adConnectUnspecified)
+                connectionString = "PROVIDER=Microsoft.Jet.OLEDB.4.0;DATA SOURCE=" & AppDomain.CurrentDomain.BaseDirectory & "brariren\" & CheckFolderandFile.folderpath(0) & "\" & CheckFolderandFile.biblefilename(Parallel2.SelectedIndex - 1).FileName
+                cn6.Open(connectionString, "", "", ADODB.ConnectOptionEnum.adConnectUnspecified)
                 cs = " SELECT * FROM  Bible where ( Book =" & CInt(Val(BibleChapterandVerseInfo.Booknumber)) & ") And ( Chapter =" & CInt(Val(BibleChapterandVerseInfo.Bookchapter)) & " ) order by book , chapter , verse "
                 With rs1
                     .Open(cs, cn6, ADODB.CursorTypeEnum.adOpenKeyset, ADODB.LockTypeEnum.adLockOptimistic)
                 End With
 
                 EncryptFile.unlock(AppDomain.CurrentDomain.BaseDirectory & "brariren\" & CheckFolderandFile.folderpath(0) & "\" & CheckFolderandFile.biblefilename(Parallel3.SelectedIndex - 1).FileName)
-                rCB = "PROVIDER=Microsoft.Jet.OLEDB.4.0;DATA SOURCE=" & AppDomain.CurrentDomain.BaseDirectory & "brariren\" & CheckFolderandFile.folderpath(0) & "\" & CheckFolderandFile.biblefilename(Parallel3.SelectedIndex - 1).FileName
-                cn8.Open(rCB, "", "", ADODB.ConnectOptionEnum.adConnectUnspecified)
+                connectionString = "PROVIDER=Microsoft.Jet.OLEDB.4.0;DATA SOURCE=" & AppDomain.CurrentDomain.BaseDirectory & "brariren\" & CheckFolderandFile.folderpath(0) & "\" & CheckFolderandFile.biblefilename(Parallel3.SelectedIndex - 1).FileName
+                cn8.Open(connectionString, "", "", ADODB.ConnectOptionEnum.adConnectUnspecified)
                 cs = " SELECT * FROM  Bible where ( Book =" & CInt(Val(BibleChapterandVerseInfo.Booknumber)) & ") And ( Chapter =" & CInt(Val(BibleChapterandVerseInfo.Bookchapter)) & " ) order by book , chapter , verse "
                 With rs2
                     .Open(cs, cn8, ADODB.CursorTypeEnum.adOpenKeyset, ADODB.LockTypeEnum.adLockOptimistic)
@@ -278,7 +278,7 @@ Partial Public Class Main
                 Dim i3 As Integer
 
 
-                For i3 = 1 To t
+                For i3 = 1 To translationCount
                     table.Columns.Add(New TableColumn())
                 Next i3
                 table.RowGroups.Add(New TableRowGroup())
@@ -377,24 +377,24 @@ Partial Public Class Main
                 EncryptFile.unlock(AppDomain.CurrentDomain.BaseDirectory & "brariren\" & CheckFolderandFile.folderpath(0) & "\" & CheckFolderandFile.biblefilename(Parallel3.SelectedIndex - 1).FileName)
             Case 4
                 EncryptFile.unlock(AppDomain.CurrentDomain.BaseDirectory & "brariren\" & CheckFolderandFile.folderpath(0) & "\" & CheckFolderandFile.biblefilename(Parallel1.SelectedIndex).FileName)
-                rCB = "PROVIDER=Microsoft.Jet.OLEDB.4.0;DATA SOURCE=" & AppDomain.CurrentDomain.BaseDirectory & "brariren\" & CheckFolderandFile.folderpath(0) & "\" & CheckFolderandFile.biblefilename(Parallel1.SelectedIndex).FileName
-                cn7.Open(rCB, "", "", ADODB.ConnectOptionEnum.adConnectUnspecified)
+                connectionString = "PROVIDER=Microsoft.Jet.OLEDB.4.0;DATA SOURCE=" & AppDomain.CurrentDomain.BaseDirectory & "brariren\" & CheckFolderandFile.folderpath(0) & "\" & CheckFolderandFile.biblefilename(Parallel1.SelectedIndex).FileName
+                cn7.Open(connectionString, "", "", ADODB.ConnectOptionEnum.adConnectUnspecified)
                 cs = " SELECT * FROM  Bible where ( Book =" & CInt(Val(BibleChapterandVerseInfo.Booknumber)) & ") And ( Chapter =" & CInt(Val(BibleChapterandVerseInfo.Bookchapter)) & " ) order by book , chapter , verse "
                 With rs
                     .Open(cs, cn7, ADODB.CursorTypeEnum.adOpenKeyset, ADODB.LockTypeEnum.adLockOptimistic)
                 End With
 
                 EncryptFile.unlock(AppDomain.CurrentDomain.BaseDirectory & "brariren\" & CheckFolderandFile.folderpath(0) & "\" & CheckFolderandFile.biblefilename(Parallel2.SelectedIndex - 1).FileName)
-                rCB = "PROVIDER=Microsoft.Jet.OLEDB.4.0;DATA SOURCE=" & AppDomain.CurrentDomain.BaseDirectory & "brariren\" & CheckFolderandFile.folderpath(0) & "\" & CheckFolderandFile.biblefilename(Parallel2.SelectedIndex - 1).FileName
-                cn6.Open(rCB, "", "", ADODB.ConnectOptionEnum.adConnectUnspecified)
+                connectionString = "PROVIDER=Microsoft.Jet.OLEDB.4.0;DATA SOURCE=" & AppDomain.CurrentDomain.BaseDirectory & "brariren\" & CheckFolderandFile.folderpath(0) & "\" & CheckFolderandFile.biblefilename(Parallel2.SelectedIndex - 1).FileName
+                cn6.Open(connectionString, "", "", ADODB.ConnectOptionEnum.adConnectUnspecified)
                 cs = " SELECT * FROM  Bible where ( Book =" & CInt(Val(BibleChapterandVerseInfo.Booknumber)) & ") And ( Chapter =" & CInt(Val(BibleChapterandVerseInfo.Bookchapter)) & " ) order by book , chapter , verse "
                 With rs1
                     .Open(cs, cn6, ADODB.CursorTypeEnum.adOpenKeyset, ADODB.LockTypeEnum.adLockOptimistic)
                 End With
 
                 EncryptFile.unlock(AppDomain.CurrentDomain.BaseDirectory & "brariren\" & CheckFolderandFile.folderpath(0) & "\" & CheckFolderandFile.biblefilename(Parallel3.SelectedIndex - 1).FileName)
-                rCB = "PROVIDER=Microsoft.Jet.OLEDB.4.0;DATA SOURCE=" & AppDomain.CurrentDomain.BaseDirectory & "brariren\" & CheckFolderandFile.folderpath(0) & "\" & CheckFolderandFile.biblefilename(Parallel3.SelectedIndex - 1).FileName
-                cn8.Open(rCB, "", "", ADODB.ConnectOptionEnum.adConnectUnspecified)
+                connectionString = "PROVIDER=Microsoft.Jet.OLEDB.4.0;DATA SOURCE=" & AppDomain.CurrentDomain.BaseDirectory & "brariren\" & CheckFolderandFile.folderpath(0) & "\" & CheckFolderandFile.biblefilename(Parallel3.SelectedIndex - 1).FileName
+                cn8.Open(connectionString, "", "", ADODB.ConnectOptionEnum.adConnectUnspecified)
                 cs = " SELECT * FROM  Bible where ( Book =" & CInt(Val(BibleChapterandVerseInfo.Booknumber)) & ") And ( Chapter =" & CInt(Val(BibleChapterandVerseInfo.Bookchapter)) & " ) order by book , chapter , verse "
                 With rs2
                     .Open(cs, cn8, ADODB.CursorTypeEnum.adOpenKeyset, ADODB.LockTypeEnum.adLockOptimistic)
@@ -402,8 +402,8 @@ Partial Public Class Main
 
                 ' The fourth translation uses cn9 and rs3.
                 EncryptFile.unlock(AppDomain.CurrentDomain.BaseDirectory & "brariren\" & CheckFolderandFile.folderpath(0) & "\" & CheckFolderandFile.biblefilename(Parallel4.SelectedIndex - 1).FileName)
-                rCB = "PROVIDER=Microsoft.Jet.OLEDB.4.0;DATA SOURCE=" & AppDomain.CurrentDomain.BaseDirectory & "brariren\" & CheckFolderandFile.folderpath(0) & "\" & CheckFolderandFile.biblefilename(Parallel4.SelectedIndex - 1).FileName
-                cn9.Open(rCB, "", "", ADODB.ConnectOptionEnum.adConnectUnspecified)
+                connectionString = "PROVIDER=Microsoft.Jet.OLEDB.4.0;DATA SOURCE=" & AppDomain.CurrentDomain.BaseDirectory & "brariren\" & CheckFolderandFile.folderpath(0) & "\" & CheckFolderandFile.biblefilename(Parallel4.SelectedIndex - 1).FileName
+                cn9.Open(connectionString, "", "", ADODB.ConnectOptionEnum.adConnectUnspecified)
                 cs = " SELECT * FROM  Bible where ( Book =" & CInt(Val(BibleChapterandVerseInfo.Booknumber)) & ") And ( Chapter =" & CInt(Val(BibleChapterandVerseInfo.Bookchapter)) & " ) order by book , chapter , verse "
                 With rs3
                     .Open(cs, cn9, ADODB.CursorTypeEnum.adOpenKeyset, ADODB.LockTypeEnum.adLockOptimistic)
@@ -412,7 +412,7 @@ Partial Public Class Main
                 Dim i4 As Integer
 
 
-                For i4 = 1 To t
+                For i4 = 1 To translationCount
                     table.Columns.Add(New TableColumn())
                 Next i4
                 table.RowGroups.Add(New TableRowGroup())
@@ -532,32 +532,32 @@ Partial Public Class Main
                 EncryptFile.unlock(AppDomain.CurrentDomain.BaseDirectory & "brariren\" & CheckFolderandFile.folderpath(0) & "\" & CheckFolderandFile.biblefilename(Parallel4.SelectedIndex - 1).FileName)
             Case 5
                 EncryptFile.unlock(AppDomain.CurrentDomain.BaseDirectory & "brariren\" & CheckFolderandFile.folderpath(0) & "\" & CheckFolderandFile.biblefilename(Parallel1.SelectedIndex).FileName)
-                rCB = "PROVIDER=Microsoft.Jet.OLEDB.4.0;DATA SOURCE=" & AppDomain.CurrentDomain.BaseDirectory & "brariren\" & CheckFolderandFile.folderpath(0) & "\" & CheckFolderandFile.biblefilename(Parallel1.SelectedIndex).FileName
-                cn7.Open(rCB, "", "", ADODB.ConnectOptionEnum.adConnectUnspecified)
+                connectionString = "PROVIDER=Microsoft.Jet.OLEDB.4.0;DATA SOURCE=" & AppDomain.CurrentDomain.BaseDirectory & "brariren\" & CheckFolderandFile.folderpath(0) & "\" & CheckFolderandFile.biblefilename(Parallel1.SelectedIndex).FileName
+                cn7.Open(connectionString, "", "", ADODB.ConnectOptionEnum.adConnectUnspecified)
                 cs = " SELECT * FROM  Bible where ( Book =" & CInt(Val(BibleChapterandVerseInfo.Booknumber)) & ") And ( Chapter =" & CInt(Val(BibleChapterandVerseInfo.Bookchapter)) & " ) order by book , chapter , verse "
                 With rs
                     .Open(cs, cn7, ADODB.CursorTypeEnum.adOpenKeyset, ADODB.LockTypeEnum.adLockOptimistic)
                 End With
 
                 EncryptFile.unlock(AppDomain.CurrentDomain.BaseDirectory & "brariren\" & CheckFolderandFile.folderpath(0) & "\" & CheckFolderandFile.biblefilename(Parallel2.SelectedIndex - 1).FileName)
-                rCB = "PROVIDER=Microsoft.Jet.OLEDB.4.0;DATA SOURCE=" & AppDomain.CurrentDomain.BaseDirectory & "brariren\" & CheckFolderandFile.folderpath(0) & "\" & CheckFolderandFile.biblefilename(Parallel2.SelectedIndex - 1).FileName
-                cn6.Open(rCB, "", "", ADODB.ConnectOptionEnum.adConnectUnspecified)
+                connectionString = "PROVIDER=Microsoft.Jet.OLEDB.4.0;DATA SOURCE=" & AppDomain.CurrentDomain.BaseDirectory & "brariren\" & CheckFolderandFile.folderpath(0) & "\" & CheckFolderandFile.biblefilename(Parallel2.SelectedIndex - 1).FileName
+                cn6.Open(connectionString, "", "", ADODB.ConnectOptionEnum.adConnectUnspecified)
                 cs = " SELECT * FROM  Bible where ( Book =" & CInt(Val(BibleChapterandVerseInfo.Booknumber)) & ") And ( Chapter =" & CInt(Val(BibleChapterandVerseInfo.Bookchapter)) & " ) order by book , chapter , verse "
                 With rs1
                     .Open(cs, cn6, ADODB.CursorTypeEnum.adOpenKeyset, ADODB.LockTypeEnum.adLockOptimistic)
                 End With
 
                 EncryptFile.unlock(AppDomain.CurrentDomain.BaseDirectory & "brariren\" & CheckFolderandFile.folderpath(0) & "\" & CheckFolderandFile.biblefilename(Parallel3.SelectedIndex - 1).FileName)
-                rCB = "PROVIDER=Microsoft.Jet.OLEDB.4.0;DATA SOURCE=" & AppDomain.CurrentDomain.BaseDirectory & "brariren\" & CheckFolderandFile.folderpath(0) & "\" & CheckFolderandFile.biblefilename(Parallel3.SelectedIndex - 1).FileName
-                cn8.Open(rCB, "", "", ADODB.ConnectOptionEnum.adConnectUnspecified)
+                connectionString = "PROVIDER=Microsoft.Jet.OLEDB.4.0;DATA SOURCE=" & AppDomain.CurrentDomain.BaseDirectory & "brariren\" & CheckFolderandFile.folderpath(0) & "\" & CheckFolderandFile.biblefilename(Parallel3.SelectedIndex - 1).FileName
+                cn8.Open(connectionString, "", "", ADODB.ConnectOptionEnum.adConnectUnspecified)
                 cs = " SELECT * FROM  Bible where ( Book =" & CInt(Val(BibleChapterandVerseInfo.Booknumber)) & ") And ( Chapter =" & CInt(Val(BibleChapterandVerseInfo.Bookchapter)) & " ) order by book , chapter , verse "
                 With rs2
                     .Open(cs, cn8, ADODB.CursorTypeEnum.adOpenKeyset, ADODB.LockTypeEnum.adLockOptimistic)
                 End With
 
                 EncryptFile.unlock(AppDomain.CurrentDomain.BaseDirectory & "brariren\" & CheckFolderandFile.folderpath(0) & "\" & CheckFolderandFile.biblefilename(Parallel4.SelectedIndex - 1).FileName)
-                rCB = "PROVIDER=Microsoft.Jet.OLEDB.4.0;DATA SOURCE=" & AppDomain.CurrentDomain.BaseDirectory & "brariren\" & CheckFolderandFile.folderpath(0) & "\" & CheckFolderandFile.biblefilename(Parallel4.SelectedIndex - 1).FileName
-                cn9.Open(rCB, "", "", ADODB.ConnectOptionEnum.adConnectUnspecified)
+                connectionString = "PROVIDER=Microsoft.Jet.OLEDB.4.0;DATA SOURCE=" & AppDomain.CurrentDomain.BaseDirectory & "brariren\" & CheckFolderandFile.folderpath(0) & "\" & CheckFolderandFile.biblefilename(Parallel4.SelectedIndex - 1).FileName
+                cn9.Open(connectionString, "", "", ADODB.ConnectOptionEnum.adConnectUnspecified)
                 cs = " SELECT * FROM  Bible where ( Book =" & CInt(Val(BibleChapterandVerseInfo.Booknumber)) & ") And ( Chapter =" & CInt(Val(BibleChapterandVerseInfo.Bookchapter)) & " ) order by book , chapter , verse "
                 With rs3
                     .Open(cs, cn9, ADODB.CursorTypeEnum.adOpenKeyset, ADODB.LockTypeEnum.adLockOptimistic)
@@ -565,8 +565,8 @@ Partial Public Class Main
 
                 ' The fifth translation uses cn10 and rs4.
                 EncryptFile.unlock(AppDomain.CurrentDomain.BaseDirectory & "brariren\" & CheckFolderandFile.folderpath(0) & "\" & CheckFolderandFile.biblefilename(Parallel5.SelectedIndex - 1).FileName)
-                rCB = "PROVIDER=Microsoft.Jet.OLEDB.4.0;DATA SOURCE=" & AppDomain.CurrentDomain.BaseDirectory & "brariren\" & CheckFolderandFile.folderpath(0) & "\" & CheckFolderandFile.biblefilename(Parallel5.SelectedIndex - 1).FileName
-                cn10.Open(rCB, "", "", ADODB.ConnectOptionEnum.adConnectUnspecified)
+                connectionString = "PROVIDER=Microsoft.Jet.OLEDB.4.0;DATA SOURCE=" & AppDomain.CurrentDomain.BaseDirectory & "brariren\" & CheckFolderandFile.folderpath(0) & "\" & CheckFolderandFile.biblefilename(Parallel5.SelectedIndex - 1).FileName
+                cn10.Open(connectionString, "", "", ADODB.ConnectOptionEnum.adConnectUnspecified)
                 cs = " SELECT * FROM  Bible where ( Book =" & CInt(Val(BibleChapterandVerseInfo.Booknumber)) & ") And ( Chapter =" & CInt(Val(BibleChapterandVerseInfo.Bookchapter)) & " ) order by book , chapter , verse "
                 With rs4
                     .Open(cs, cn10, ADODB.CursorTypeEnum.adOpenKeyset, ADODB.LockTypeEnum.adLockOptimistic)
@@ -575,7 +575,7 @@ Partial Public Class Main
                 Dim i4 As Integer
 
 
-                For i4 = 1 To t
+                For i4 = 1 To translationCount
                     table.Columns.Add(New TableColumn())
                 Next i4
                 table.RowGroups.Add(New TableRowGroup())
@@ -722,35 +722,35 @@ Partial Public Class Main
         End Select
         ' The credit paragraph is added after every case and after any skipped error. Its
         ' direction and font are fixed, so it reads the same under a Persian layout.
-        Dim p As New Paragraph
-        p.TextAlignment = TextAlignment.Center
-        p.Foreground = System.Windows.Media.Brushes.Navy
-        p.FontSize = 12
-        p.FlowDirection = FlowDirection.LeftToRight
-        p.FontFamily = New System.Windows.Media.FontFamily("Arial")
-        Dim mhr2 As Run
-        Dim mhh As Hyperlink
-        mhr2 = New Run("Compare Bible Translations, Copyright © 2005 - 2013, All rights reserved www.parallelbible.example")
-        mhh = New Hyperlink(mhr2)
-        mhh.Foreground = System.Windows.Media.Brushes.Navy
+        Dim creditParagraph As New Paragraph
+        creditParagraph.TextAlignment = TextAlignment.Center
+        creditParagraph.Foreground = System.Windows.Media.Brushes.Navy
+        creditParagraph.FontSize = 12
+        creditParagraph.FlowDirection = FlowDirection.LeftToRight
+        creditParagraph.FontFamily = New System.Windows.Media.FontFamily("Arial")
+        Dim creditRun As Run
+        Dim creditLink As Hyperlink
+        creditRun = New Run("Compare Bible Translations, Copyright © 2005 - 2013, All rights reserved www.parallelbible.example")
+        creditLink = New Hyperlink(creditRun)
+        creditLink.Foreground = System.Windows.Media.Brushes.Navy
         ' Setting TextDecorations to Nothing removes the default hyperlink underline.
-        mhh.TextDecorations = Nothing
-        mhh.Name = Trim("BrarirenSoftware")
-        mhh.TextDecorations = Nothing
+        creditLink.TextDecorations = Nothing
+        creditLink.Name = "BrarirenSoftware"
+        creditLink.TextDecorations = Nothing
         ' Clicks on the credit link go to runhyperlink, while verse numbers go to Addreference.
-        AddHandler mhh.Click, AddressOf runhyperlink
-        p.Inlines.Add(mhh)
+        AddHandler creditLink.Click, AddressOf runhyperlink
+        creditParagraph.Inlines.Add(creditLink)
 
-        TextParallel.Blocks.Add(p)
+        TextParallel.Blocks.Add(creditParagraph)
         ' Focus is taken last, so it lands on the finished document.
         TextParallel.Focus()
     End Sub
     ''' <summary>
-    ''' Gives the table row r, and a cell in each of its first cells columns (a blank one where
-    ''' the translation of that column has no verse there), so the next cell lands in column cells.
+    ''' Gives the table row rowIndex, and a cell in each of its columns before columnIndex (a blank
+    ''' one where the translation of that column has no verse there), so the next cell lands in column columnIndex.
     ''' </summary>
-    Private Shared Sub PadRow(ByVal table As Table, ByVal r As Integer, ByVal cells As Integer)
-        If table.RowGroups(0).Rows.Count <= r Then table.RowGroups(0).Rows.Add(New TableRow())
-        Do While table.RowGroups(0).Rows(r).Cells.Count < cells : table.RowGroups(0).Rows(r).Cells.Add(New TableCell()) : Loop
+    Private Shared Sub PadRow(ByVal table As Table, ByVal rowIndex As Integer, ByVal columnIndex As Integer)
+        If table.RowGroups(0).Rows.Count <= rowIndex Then table.RowGroups(0).Rows.Add(New TableRow())
+        Do While table.RowGroups(0).Rows(rowIndex).Cells.Count < columnIndex : table.RowGroups(0).Rows(rowIndex).Cells.Add(New TableCell()) : Loop
     End Sub
 End Class
