@@ -155,10 +155,10 @@ Partial Public Class Main
             num = 1
         End If
         Dim startpoint As TextPointer
-        Dim endstartpoint As TextPointer
+        Dim endPoint As TextPointer
         startpoint = fdr(num - 1).Selection.Start
-        endstartpoint = fdr(num - 1).Selection.End
-        Dim tr As New TextRange(startpoint, endstartpoint)
+        endPoint = fdr(num - 1).Selection.End
+        Dim tr As New TextRange(startpoint, endPoint)
 
         Dim cursorPos As Integer
         ' Offsets are the length of the plain text from the start of the document to each
@@ -185,10 +185,10 @@ Partial Public Class Main
             num = 1
         End If
         Dim startpoint As TextPointer
-        Dim endstartpoint As TextPointer
+        Dim endPoint As TextPointer
         startpoint = fdr(num - 1).Selection.Start
-        endstartpoint = fdr(num - 1).Selection.End
-        Dim tr As New TextRange(startpoint, endstartpoint)
+        endPoint = fdr(num - 1).Selection.End
+        Dim tr As New TextRange(startpoint, endPoint)
         Dim cursorPos As Integer
         cursorPos = New TextRange(fdr(num - 1).Document.ContentStart, fdr(num - 1).Selection.Start).Text.Length
         Dim cursorPos2 As Integer
@@ -205,10 +205,10 @@ Partial Public Class Main
             num = 1
         End If
         Dim startpoint As TextPointer
-        Dim endstartpoint As TextPointer
+        Dim endPoint As TextPointer
         startpoint = fdr(num - 1).Selection.Start
-        endstartpoint = fdr(num - 1).Selection.End
-        Dim tr As New TextRange(startpoint, endstartpoint)
+        endPoint = fdr(num - 1).Selection.End
+        Dim tr As New TextRange(startpoint, endPoint)
         Dim cursorPos As Integer
         cursorPos = New TextRange(fdr(num - 1).Document.ContentStart, fdr(num - 1).Selection.Start).Text.Length
         Dim cursorPos2 As Integer
@@ -225,10 +225,10 @@ Partial Public Class Main
             num = 1
         End If
         Dim startpoint As TextPointer
-        Dim endstartpoint As TextPointer
+        Dim endPoint As TextPointer
         startpoint = fdr(num - 1).Selection.Start
-        endstartpoint = fdr(num - 1).Selection.End
-        Dim tr As New TextRange(startpoint, endstartpoint)
+        endPoint = fdr(num - 1).Selection.End
+        Dim tr As New TextRange(startpoint, endPoint)
         Dim cursorPos As Integer
         cursorPos = New TextRange(fdr(num - 1).Document.ContentStart, fdr(num - 1).Selection.Start).Text.Length
         Dim cursorPos2 As Integer
@@ -247,10 +247,10 @@ Partial Public Class Main
         End If
 
         Dim startpoint As TextPointer
-        Dim endstartpoint As TextPointer
+        Dim endPoint As TextPointer
         startpoint = fdr(num - 1).Selection.Start
-        endstartpoint = fdr(num - 1).Selection.End
-        Dim tr As New TextRange(startpoint, endstartpoint)
+        endPoint = fdr(num - 1).Selection.End
+        Dim tr As New TextRange(startpoint, endPoint)
         Dim cursorPos As Integer
         cursorPos = New TextRange(fdr(num - 1).Document.ContentStart, fdr(num - 1).Selection.Start).Text.Length
         Dim cursorPos2 As Integer
@@ -267,10 +267,10 @@ Partial Public Class Main
             num = 1
         End If
         Dim startpoint As TextPointer
-        Dim endstartpoint As TextPointer
+        Dim endPoint As TextPointer
         startpoint = fdr(num - 1).Selection.Start
-        endstartpoint = fdr(num - 1).Selection.End
-        Dim tr As New TextRange(startpoint, endstartpoint)
+        endPoint = fdr(num - 1).Selection.End
+        Dim tr As New TextRange(startpoint, endPoint)
         Dim cursorPos As Integer
         cursorPos = New TextRange(fdr(num - 1).Document.ContentStart, fdr(num - 1).Selection.Start).Text.Length
         Dim cursorPos2 As Integer
@@ -291,10 +291,10 @@ Partial Public Class Main
             num = 1
         End If
         Dim startpoint As TextPointer
-        Dim endstartpoint As TextPointer
+        Dim endPoint As TextPointer
         startpoint = fdr(num - 1).Selection.Start
-        endstartpoint = fdr(num - 1).Selection.End
-        Dim tr As New TextRange(startpoint, endstartpoint)
+        endPoint = fdr(num - 1).Selection.End
+        Dim tr As New TextRange(startpoint, endPoint)
         Dim cursorPos As Integer
         cursorPos = New TextRange(fdr(num - 1).Document.ContentStart, fdr(num - 1).Selection.Start).Text.Length
         Dim cursorPos2 As Integer
@@ -317,10 +317,10 @@ Partial Public Class Main
             num = 1
         End If
         Dim startpoint As TextPointer
-        Dim endstartpoint As TextPointer
+        Dim endPoint As TextPointer
         startpoint = fdr(num - 1).Selection.Start
-        endstartpoint = fdr(num - 1).Selection.End
-        Dim tr As New TextRange(startpoint, endstartpoint)
+        endPoint = fdr(num - 1).Selection.End
+        Dim tr As New TextRange(startpoint, endPoint)
         Dim cursorPos As Integer
         cursorPos = New TextRange(fdr(num - 1).Document.ContentStart, fdr(num - 1).Selection.Start).Text.Length
         Dim cursorPos2 As Integer
@@ -338,10 +338,10 @@ Partial Public Class Main
             num = 1
         End If
         Dim startpoint As TextPointer
-        Dim endstartpoint As TextPointer
+        Dim endPoint As TextPointer
         startpoint = fdr(num - 1).Selection.Start
-        endstartpoint = fdr(num - 1).Selection.End
-        Dim tr As New TextRange(startpoint, endstartpoint)
+        endPoint = fdr(num - 1).Selection.End
+        Dim tr As New TextRange(startpoint, endPoint)
         Dim cursorPos As Integer
         cursorPos = New TextRange(fdr(num - 1).Document.ContentStart, fdr(num - 1).Selection.Start).Text.Length
         Dim cursorPos2 As Integer
@@ -353,13 +353,13 @@ Partial Public Class Main
     ''' <summary>
     ''' Walks forward one symbol at a time and counts only positions that follow text, or the very
     ''' start of the content. Element boundaries such as run and paragraph edges are passed over
-    ''' without being counted. If x is 0 or less, start is returned. At the end of the document, the
+    ''' without being counted. If charCount is 0 or less, start is returned. At the end of the document, the
     ''' last position reached is returned instead of failing.
     ''' </summary>
-    Public Function GetPoint(start As TextPointer, x As Integer) As TextPointer
+    Public Function GetPoint(start As TextPointer, charCount As Integer) As TextPointer
         Dim count As Integer = 0
         Dim pointer As TextPointer = start
-        While count < x
+        While count < charCount
             If pointer.GetPointerContext(LogicalDirection.Backward) = TextPointerContext.Text Or pointer.GetPointerContext(LogicalDirection.Backward) = TextPointerContext.None Then
                 count += 1
             End If
@@ -383,10 +383,10 @@ Partial Public Class Main
         End
     End Sub
     ''' <summary>
-    ''' Reapplies every stored mark for one translation tab, book and chapter. translatename must be
+    ''' Reapplies every stored mark for one translation tab, book and chapter. tabNumber must be
     ''' a numeric tab number: CInt of anything else throws, and the Catch swallows it.
     ''' </summary>
-    Public Sub LoadMarkup(translatename As String, Book As Integer, chapter As Integer)
+    Public Sub LoadMarkup(tabNumber As String, Book As Integer, chapter As Integer)
 
         Dim objConn As ADODB.Connection = New ADODB.Connection
         Try
@@ -402,22 +402,22 @@ Partial Public Class Main
             connStr = "PROVIDER=Microsoft.Jet.OLEDB.4.0;DATA SOURCE=" & AppDomain.CurrentDomain.BaseDirectory & "brariren\" & folderpath(1) & "\markup.dat"
 
             objConn.Open(connStr)
-            strSQL = " SELECT * FROM  Overlay where ( translatetab =" & CInt(translatename) & ") And ( book =" & Book & ") And ( chapter =" & chapter & ")"
+            strSQL = " SELECT * FROM  Overlay where ( translatetab =" & CInt(tabNumber) & ") And ( book =" & Book & ") And ( chapter =" & chapter & ")"
             ' A keyset cursor is used because ADO's RecordCount gives the real count only for
             ' cursors that support it. A forward-only cursor returns -1, and the loop below would
             ' not run.
             objRS.Open(strSQL, objConn, CursorTypeEnum.adOpenKeyset, LockTypeEnum.adLockOptimistic)
             For i = 1 To objRS.RecordCount
                 ' The row's translatetab picks the reader. The WHERE clause makes it equal to
-                ' translatename.
+                ' tabNumber.
                 Dim select1 As TextSelection = Me.fdr(CInt(objRS.Fields("translatetab").Value - 1)).Selection
-                Dim selStart As TextPointer = Me.fdr(CInt(objRS.Fields("translatetab").Value - 1)).Document.ContentStart
+                Dim docStart As TextPointer = Me.fdr(CInt(objRS.Fields("translatetab").Value - 1)).Document.ContentStart
                 ' GetPoint is given the stored st minus 2, and the end is that point plus the
                 ' stored length. Example: st = 10 and en = 18 select from GetPoint(8) to
                 ' GetPoint(16).
-                Dim start1 As TextPointer = Me.GetPoint(selStart, (objRS.Fields("st").Value - 2))
+                Dim start1 As TextPointer = Me.GetPoint(docStart, (objRS.Fields("st").Value - 2))
                 Dim length1 As Integer = objRS.Fields("en").Value - objRS.Fields("st").Value
-                Dim end1 As TextPointer = Me.GetPoint(selStart, ((objRS.Fields("st").Value - 2) + length1))
+                Dim end1 As TextPointer = Me.GetPoint(docStart, ((objRS.Fields("st").Value - 2) + length1))
                 ' Each mark is applied by moving the reader's own selection, so after the loop the
                 ' last stored range would be left selected.
                 select1.Select(start1, end1)
@@ -446,11 +446,11 @@ Partial Public Class Main
 
             ' Moves the selection to st..en, both 0 at this point, which collapses it to the start
             ' of the document and clears the last mark's range.
-            Dim select2 As TextSelection = Me.fdr(CInt(translatename) - 1).Selection
-            Dim selStart2 As TextPointer = Me.fdr(CInt(translatename) - 1).Document.ContentStart
-            Dim start2 As TextPointer = Me.GetPoint(selStart2, Me.st)
+            Dim select2 As TextSelection = Me.fdr(CInt(tabNumber) - 1).Selection
+            Dim docStart2 As TextPointer = Me.fdr(CInt(tabNumber) - 1).Document.ContentStart
+            Dim start2 As TextPointer = Me.GetPoint(docStart2, Me.st)
             Dim length2 As Integer = Me.en - Me.st
-            Dim end2 As TextPointer = Me.GetPoint(selStart2, (Me.st + length2))
+            Dim end2 As TextPointer = Me.GetPoint(docStart2, (Me.st + length2))
             select2.Select(start2, end2)
 
 
