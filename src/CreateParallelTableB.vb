@@ -32,10 +32,10 @@ Module CreateParallelTableB
         Dim myNumparallelBook, myNumparallelChapter As String
         Dim myNumparallelverse As String
         Try
-            Dim Textparallel1ans, Textparallel1rank, Textparallel1namebook, Textparallel1verse, Textparallel1chapter, par1namebook As String
+            Dim verseText, bookNumber, bookName, verseNumber, chapterNumber, par1namebook As String
 
 
-            Dim countNumparallelCombox As Byte
+            Dim extraTranslationCount As Byte
 
 
             Dim VNumber As Byte
@@ -43,57 +43,57 @@ Module CreateParallelTableB
             myNumparallelChapter = winmain.FastAccessChapter.Text
             myNumparallelverse = winmain.FastAccessVerse.Text
 
-            countNumparallelCombox = winmain.SortArrayParallel()
+            extraTranslationCount = winmain.SortArrayParallel()
 
 
-            ' Translation 0 is always printed first. The extra ones, 1 to countNumparallelCombox,
+            ' Translation 0 is always printed first. The extra ones, 1 to extraTranslationCount,
             ' follow in order.
-            For VNumber = 1 To NumberOfVerse(CStr(SaveandLoad.windowsRegistersReader), CheckFolderandFile.biblefilename(0).AddressBible, myNumparallelBook, myNumparallelChapter)
+            For VNumber = 1 To NumberOfVerse(SaveandLoad.windowsRegistersReader, CheckFolderandFile.biblefilename(0).AddressBible, myNumparallelBook, myNumparallelChapter)
 
 
                 ' Each verse takes five separate reads, one per column code 0–4, before the verse
                 ' is written to TextParallel.
-                Textparallel1ans = readerverse2(CLng(0), CStr(SaveandLoad.windowsRegistersReader), _
+                verseText = readerverse2(0, SaveandLoad.windowsRegistersReader, _
                       CheckFolderandFile.biblefilename(0).AddressBible, myNumparallelBook, myNumparallelChapter, VNumber)
 
-                Textparallel1rank = readerverse2(CLng(1), CStr(SaveandLoad.windowsRegistersReader), _
+                bookNumber = readerverse2(1, SaveandLoad.windowsRegistersReader, _
                       CheckFolderandFile.biblefilename(0).AddressBible, myNumparallelBook, myNumparallelChapter, VNumber)
 
-                Textparallel1namebook = readerverse2(CLng(4), CStr(SaveandLoad.windowsRegistersReader), _
+                bookName = readerverse2(4, SaveandLoad.windowsRegistersReader, _
                      CheckFolderandFile.biblefilename(0).AddressBible, myNumparallelBook, myNumparallelChapter, VNumber)
-                Textparallel1chapter = readerverse2(CLng(2), CStr(SaveandLoad.windowsRegistersReader), _
+                chapterNumber = readerverse2(2, SaveandLoad.windowsRegistersReader, _
                       CheckFolderandFile.biblefilename(0).AddressBible, myNumparallelBook, myNumparallelChapter, VNumber)
-                Textparallel1verse = readerverse2(CLng(3), CStr(SaveandLoad.windowsRegistersReader), _
+                verseNumber = readerverse2(3, SaveandLoad.windowsRegistersReader, _
                        CheckFolderandFile.biblefilename(0).AddressBible, myNumparallelBook, myNumparallelChapter, VNumber)
 
-                TextboxParalleManualy(CStr(SaveandLoad.windowsRegistersReader), winmain.Dispatcher, winmain.TextParallel, Textparallel1ans, Textparallel1rank, Textparallel1namebook, _
-                                Textparallel1verse, Textparallel1chapter, CStr(CheckFolderandFile.biblefilename(0).color), CheckFolderandFile.biblefilename(0).TabName, CheckFolderandFile.biblefilename(0).BibleInfo, CheckFolderandFile.biblefilename(0).AddressBible, myNumparallelBook)
+                TextboxParalleManualy(SaveandLoad.windowsRegistersReader, winmain.Dispatcher, winmain.TextParallel, verseText, bookNumber, bookName, _
+                                verseNumber, chapterNumber, CheckFolderandFile.biblefilename(0).color, CheckFolderandFile.biblefilename(0).TabName, CheckFolderandFile.biblefilename(0).BibleInfo, CheckFolderandFile.biblefilename(0).AddressBible, myNumparallelBook)
 
 
             Next
 
 
             ' A count of 0 skips this loop, leaving only translation 0.
-            For i As Byte = 1 To countNumparallelCombox
+            For i As Byte = 1 To extraTranslationCount
 
                 With CheckFolderandFile.biblefilename(i)
-                    For VNumber = 1 To NumberOfVerse(CStr(SaveandLoad.windowsRegistersReader), CheckFolderandFile.biblefilename(i).AddressBible, myNumparallelBook, myNumparallelChapter)
+                    For VNumber = 1 To NumberOfVerse(SaveandLoad.windowsRegistersReader, CheckFolderandFile.biblefilename(i).AddressBible, myNumparallelBook, myNumparallelChapter)
 
-                        Textparallel1ans = readerverse2(CLng(0), CStr(SaveandLoad.windowsRegistersReader), _
+                        verseText = readerverse2(0, SaveandLoad.windowsRegistersReader, _
                               CheckFolderandFile.biblefilename(i).AddressBible, myNumparallelBook, myNumparallelChapter, VNumber)
 
-                        Textparallel1rank = readerverse2(CLng(1), CStr(SaveandLoad.windowsRegistersReader), _
+                        bookNumber = readerverse2(1, SaveandLoad.windowsRegistersReader, _
                               CheckFolderandFile.biblefilename(i).AddressBible, myNumparallelBook, myNumparallelChapter, VNumber)
 
-                        Textparallel1namebook = readerverse2(CLng(4), CStr(SaveandLoad.windowsRegistersReader), _
+                        bookName = readerverse2(4, SaveandLoad.windowsRegistersReader, _
                              CheckFolderandFile.biblefilename(i).AddressBible, myNumparallelBook, myNumparallelChapter, VNumber)
-                        Textparallel1chapter = readerverse2(CLng(2), CStr(SaveandLoad.windowsRegistersReader), _
+                        chapterNumber = readerverse2(2, SaveandLoad.windowsRegistersReader, _
                               CheckFolderandFile.biblefilename(i).AddressBible, myNumparallelBook, myNumparallelChapter, VNumber)
-                        Textparallel1verse = readerverse2(CLng(3), CStr(SaveandLoad.windowsRegistersReader), _
+                        verseNumber = readerverse2(3, SaveandLoad.windowsRegistersReader, _
                                CheckFolderandFile.biblefilename(i).AddressBible, myNumparallelBook, myNumparallelChapter, VNumber)
 
-                        TextboxParalleManualy(CStr(SaveandLoad.windowsRegistersReader), winmain.Dispatcher, winmain.TextParallel, Textparallel1ans, Textparallel1rank, Textparallel1namebook, _
-                                        Textparallel1verse, Textparallel1chapter, CStr(CheckFolderandFile.biblefilename(i).color), CheckFolderandFile.biblefilename(i).TabName, CheckFolderandFile.biblefilename(i).BibleInfo, CheckFolderandFile.biblefilename(i).AddressBible, myNumparallelBook)
+                        TextboxParalleManualy(SaveandLoad.windowsRegistersReader, winmain.Dispatcher, winmain.TextParallel, verseText, bookNumber, bookName, _
+                                        verseNumber, chapterNumber, CheckFolderandFile.biblefilename(i).color, CheckFolderandFile.biblefilename(i).TabName, CheckFolderandFile.biblefilename(i).BibleInfo, CheckFolderandFile.biblefilename(i).AddressBible, myNumparallelBook)
 
 
                     Next
