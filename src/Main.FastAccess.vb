@@ -43,14 +43,14 @@ Partial Public Class Main
                 Dim bibleselectsyntax As String = String.Empty
                 Dim booknumber As Byte
 
-                Dim x As Byte = TabDocReader.giveTab
+                Dim tabNumber As Byte = TabDocReader.giveTab
 
                 ' A tab index of 0 is treated as 1, because the file list and fd are indexed with
-                ' x - 1.
-                If x = 0 Then x = 1
-                EncryptFile.unlock(System.AppDomain.CurrentDomain.BaseDirectory + "brariren\" & CheckFolderandFile.folderpath(0) & "\" & CheckFolderandFile.biblefilename(x - 1).FileName)
+                ' tabNumber - 1.
+                If tabNumber = 0 Then tabNumber = 1
+                EncryptFile.unlock(System.AppDomain.CurrentDomain.BaseDirectory + "brariren\" & CheckFolderandFile.folderpath(0) & "\" & CheckFolderandFile.biblefilename(tabNumber - 1).FileName)
                 unlocked = True
-                bibleconstring = "PROVIDER=Microsoft.Jet.OLEDB.4.0;DATA SOURCE=" & System.AppDomain.CurrentDomain.BaseDirectory + "brariren\" & CheckFolderandFile.folderpath(0) & "\" & CheckFolderandFile.biblefilename(x - 1).FileName
+                bibleconstring = "PROVIDER=Microsoft.Jet.OLEDB.4.0;DATA SOURCE=" & System.AppDomain.CurrentDomain.BaseDirectory + "brariren\" & CheckFolderandFile.folderpath(0) & "\" & CheckFolderandFile.biblefilename(tabNumber - 1).FileName
                 biblecon.Open(bibleconstring)
 
                 Dim booknametemp As String = Trim(FastAccessBook.Text)
@@ -62,36 +62,36 @@ Partial Public Class Main
                 bibleselectsyntax = " SELECT *  FROM  Bible where ( Book = " & booknumber & ") and  ( Chapter = " & Integer.Parse(Trim(FastAccessChapter.Text)) & ")  and  ( Verse = " & Integer.Parse(Trim(FastAccessVerse.Text)) & ")  "
                 biblers.Open(bibleselectsyntax, biblecon, ADODB.CursorTypeEnum.adOpenDynamic, ADODB.LockTypeEnum.adLockOptimistic)
 
-                Dim no2 As Byte
+                Dim matchCount As Byte
                 ' A nonzero count means the verse exists, and only then does the view move.
-                If biblers.RecordCount <> 0 Then no2 = biblers.RecordCount
+                If biblers.RecordCount <> 0 Then matchCount = biblers.RecordCount
                 biblers.Close()
                 biblecon.Close()
 
                 ' Unlock is called here, or in the Catch when the lookup throws before this line,
                 ' so the file gets its second call once.
-                EncryptFile.unlock(System.AppDomain.CurrentDomain.BaseDirectory + "brariren\" & CheckFolderandFile.folderpath(0) & "\" & CheckFolderandFile.biblefilename(x - 1).FileName)
+                EncryptFile.unlock(System.AppDomain.CurrentDomain.BaseDirectory + "brariren\" & CheckFolderandFile.folderpath(0) & "\" & CheckFolderandFile.biblefilename(tabNumber - 1).FileName)
                 unlocked = False
-                If Not no2 = 0 Then
+                If Not matchCount = 0 Then
                     BibleChapterandVerseInfo.Booknumber = booknumber
                     ' Chapter and verse are stored as typed, and both parsed as integers above.
                     BibleChapterandVerseInfo.Bookchapter = FastAccessChapter.Text
                     BibleChapterandVerseInfo.Versenumber = FastAccessVerse.Text
-                    AddVerse(fd(x - 1))
-                    LoadMarkup(x, BibleChapterandVerseInfo.Booknumber, BibleChapterandVerseInfo.Bookchapter)
+                    AddVerse(fd(tabNumber - 1))
+                    LoadMarkup(tabNumber, BibleChapterandVerseInfo.Booknumber, BibleChapterandVerseInfo.Bookchapter)
 
                     ' This is set after AddVerse so the newly filled document shows its first
                     ' block right-to-left for Persian text.
-                    fd(x - 1).Blocks.FirstBlock.FlowDirection = System.Windows.FlowDirection.RightToLeft
-                    fd(x - 1).Focus()
+                    fd(tabNumber - 1).Blocks.FirstBlock.FlowDirection = System.Windows.FlowDirection.RightToLeft
+                    fd(tabNumber - 1).Focus()
                     Global.Brariren.RecentBook.SaveRecent()
                     Addreferenceforfiesttime()
                 End If
             Catch ex As Exception
                 If biblecon.State = ADODB.ObjectStateEnum.adStateOpen Then biblecon.Close()
-                Dim x As Byte = TabDocReader.giveTab
-                If x = 0 Then x = 1
-                If unlocked Then EncryptFile.unlock(System.AppDomain.CurrentDomain.BaseDirectory + "brariren\" & CheckFolderandFile.folderpath(0) & "\" & CheckFolderandFile.biblefilename(x - 1).FileName)
+                Dim tabNumber As Byte = TabDocReader.giveTab
+                If tabNumber = 0 Then tabNumber = 1
+                If unlocked Then EncryptFile.unlock(System.AppDomain.CurrentDomain.BaseDirectory + "brariren\" & CheckFolderandFile.folderpath(0) & "\" & CheckFolderandFile.biblefilename(tabNumber - 1).FileName)
             End Try
             ' Focus returns to the chapter box after every Enter, whether the verse was found or
             ' not.
@@ -121,9 +121,9 @@ Partial Public Class Main
         ' Any error creating or showing the parallel-verse window is ignored, and no message is
         ' given.
         On Error Resume Next
-        Dim x As New parallelverse
-        x.Owner = Me
-        x.Show()
+        Dim parallelVerseWindow As New parallelverse
+        parallelVerseWindow.Owner = Me
+        parallelVerseWindow.Show()
 
     End Sub
 
