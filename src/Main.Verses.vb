@@ -79,27 +79,27 @@ Partial Public Class Main
         ' The chapter strip is laid out right to left whatever the translation's language.
         senderTag.Blocks.FirstBlock.FlowDirection = System.Windows.FlowDirection.RightToLeft
 
-        Dim paragraph5 As New System.Windows.Documents.Paragraph()
-        paragraph5.TextAlignment = TextAlignment.Center
-        paragraph5.Foreground = Brushes.LightSkyBlue
-        paragraph5.FontSize = "18"
-        paragraph5.FontWeight = FontWeights.Bold
+        Dim titleParagraph As New System.Windows.Documents.Paragraph()
+        titleParagraph.TextAlignment = TextAlignment.Center
+        titleParagraph.Foreground = Brushes.LightSkyBlue
+        titleParagraph.FontSize = "18"
+        titleParagraph.FontWeight = FontWeights.Bold
 
         ' A lan of "r" marks a right-to-left translation, which gets the Persian book name. Other
         ' translations get the English name and a left-to-right document.
         If CheckFolderandFile.biblefilename(Tab).lan = "r" Then
-            paragraph5.FlowDirection = System.Windows.FlowDirection.RightToLeft
-            paragraph5.Inlines.Add(vbCrLf & BibleChapterandVerseInfo.NameBook_Fa(BibleChapterandVerseInfo.Booknumber) + " فصل " + BibleChapterandVerseInfo.Bookchapter & vbCrLf)
+            titleParagraph.FlowDirection = System.Windows.FlowDirection.RightToLeft
+            titleParagraph.Inlines.Add(vbCrLf & BibleChapterandVerseInfo.NameBook_Fa(BibleChapterandVerseInfo.Booknumber) + " فصل " + BibleChapterandVerseInfo.Bookchapter & vbCrLf)
             paragraph.FlowDirection = System.Windows.FlowDirection.RightToLeft
             senderTag.Blocks.FirstBlock.FlowDirection = System.Windows.FlowDirection.RightToLeft
         Else
-            paragraph5.FlowDirection = System.Windows.FlowDirection.LeftToRight
-            paragraph5.Inlines.Add(vbCrLf & BibleChapterandVerseInfo.NameBook_EN(BibleChapterandVerseInfo.Booknumber) + " Chapter " + BibleChapterandVerseInfo.Bookchapter & vbCrLf)
+            titleParagraph.FlowDirection = System.Windows.FlowDirection.LeftToRight
+            titleParagraph.Inlines.Add(vbCrLf & BibleChapterandVerseInfo.NameBook_EN(BibleChapterandVerseInfo.Booknumber) + " Chapter " + BibleChapterandVerseInfo.Bookchapter & vbCrLf)
             paragraph.FlowDirection = System.Windows.FlowDirection.LeftToRight
             senderTag.FlowDirection = System.Windows.FlowDirection.LeftToRight
         End If
 
-        senderTag.Blocks.Add(paragraph5)
+        senderTag.Blocks.Add(titleParagraph)
 
         Dim para As New System.Windows.Documents.Paragraph()
         Dim Tn As New System.Windows.Controls.TextBox
@@ -186,12 +186,12 @@ Partial Public Class Main
         mycon.Close()
         EncryptFile.unlock(AppDomain.CurrentDomain.BaseDirectory & "brariren\" & CheckFolderandFile.folderpath(0) & "\" & CheckFolderandFile.biblefilename(Tab).FileName)
 
-        Dim paragraph2 As New System.Windows.Documents.Paragraph()
-        paragraph2.TextAlignment = TextAlignment.Center
-        paragraph2.Foreground = Brushes.Navy
-        paragraph2.FontSize = 12
-        paragraph2.FlowDirection = System.Windows.FlowDirection.LeftToRight
-        paragraph2.FontFamily = New System.Windows.Media.FontFamily("Arial")
+        Dim creditParagraph As New System.Windows.Documents.Paragraph()
+        creditParagraph.TextAlignment = TextAlignment.Center
+        creditParagraph.Foreground = Brushes.Navy
+        creditParagraph.FontSize = 12
+        creditParagraph.FlowDirection = System.Windows.FlowDirection.LeftToRight
+        creditParagraph.FontFamily = New System.Windows.Media.FontFamily("Arial")
         Dim copyrightLine As String
         Dim persianname As String
         Select Case CheckFolderandFile.biblefilename(Tab).TabName
@@ -215,15 +215,15 @@ Partial Public Class Main
                 persianname = "Biblica"
         End Select
         Dim hLM As New System.Windows.Documents.Run(copyrightLine)
-        Dim Hyperlink As New System.Windows.Documents.Hyperlink(hLM)
-        Hyperlink.Foreground = System.Windows.Media.Brushes.Navy
-        Hyperlink.Name = Trim(persianname)
-        AddHandler Hyperlink.Click, AddressOf runhyperlink
-        Hyperlink.TextDecorations = Nothing
-        paragraph2.Inlines.Add(Hyperlink)
-        senderTag.Blocks.Add(paragraph2)
+        Dim creditLink As New System.Windows.Documents.Hyperlink(hLM)
+        creditLink.Foreground = System.Windows.Media.Brushes.Navy
+        creditLink.Name = Trim(persianname)
+        AddHandler creditLink.Click, AddressOf runhyperlink
+        creditLink.TextDecorations = Nothing
+        creditParagraph.Inlines.Add(creditLink)
+        senderTag.Blocks.Add(creditParagraph)
 
-        Dim paragraph99 As New System.Windows.Documents.Paragraph
+        Dim bottomChapterLinks As New System.Windows.Documents.Paragraph
 
         ' A second chapter strip at the bottom uses the same Names and handler as the top one, so
         ' either strip navigates.
@@ -245,10 +245,10 @@ Partial Public Class Main
             hyperlm5.TextDecorations = Nothing
             AddHandler hyperlm5.Click, AddressOf loadtopbottom
 
-            paragraph99.Inlines.Add(hyperlm5)
+            bottomChapterLinks.Inlines.Add(hyperlm5)
         Next
-        paragraph99.LineHeight = 1
-        senderTag.Blocks.Add(paragraph99)
+        bottomChapterLinks.LineHeight = 1
+        senderTag.Blocks.Add(bottomChapterLinks)
         ' Setting the whole document left to right above would otherwise have reset the top
         ' strip's direction.
         senderTag.Blocks.FirstBlock.FlowDirection = System.Windows.FlowDirection.RightToLeft
