@@ -1,4 +1,3 @@
-Imports Brariren.Core
 Imports System.Data.Sql
 Imports System.Data.SqlClient
 Imports System.Globalization.CultureInfo
@@ -57,7 +56,7 @@ Partial Public Class Main
             .FontFamily = New FontFamily("B Nazanin")
             .FontSize = 18
             .TextWrapping = Windows.TextWrapping.Wrap
-            .AcceptsReturn = "True"
+            .AcceptsReturn = True
             .VerticalScrollBarVisibility = Controls.ScrollBarVisibility.Auto
         End With
         ' txtNote is Shared and must already exist, because there is no Try here.
@@ -92,7 +91,7 @@ Partial Public Class Main
                     .Name = "MainTop_" & num
                     .Header = CheckFolderandFile.biblefilename(num - 1).TabName
                     .ContextMenuTemplate = Nothing
-                    .CanUserClose = "False"
+                    .CanUserClose = False
                     .Tag = num - 1
                 End With
                 With fd(num - 1)
@@ -215,7 +214,7 @@ Partial Public Class Main
                 .Name = "rPanREF"
                 .Header = "آیات مرتبط"
                 .ContextMenuTemplate = Nothing
-                .CanUserClose = "False"
+                .CanUserClose = False
                 .Tag = 0
                 .FontSize = 14
             End With
@@ -251,7 +250,7 @@ Partial Public Class Main
             With rPan(1)
                 .Header = "بررسی یک آیه در ترجمه‌ها مختلف"
                 .ContextMenuTemplate = Nothing
-                .CanUserClose = "False"
+                .CanUserClose = False
                 .FontSize = 14
                 .Tag = 0
             End With

@@ -197,9 +197,9 @@ Partial Public Class Main
         Else
             index = index - 1
         End If
-        Dim textPointerB As TextPointer = fdr(index).Selection.Start
-        Dim textPointerA As TextPointer = fdr(index).Selection.End
-        Dim flowDocumentTextRange As New TextRange(textPointerB, textPointerA)
+        Dim selectionStart As TextPointer = fdr(index).Selection.Start
+        Dim selectionEnd As TextPointer = fdr(index).Selection.End
+        Dim flowDocumentTextRange As New TextRange(selectionStart, selectionEnd)
 
         Using stream As New MemoryStream()
             flowDocumentTextRange.Save(stream, DataFormats.Text)

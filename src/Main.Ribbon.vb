@@ -105,7 +105,7 @@ Partial Public Class Main
         Try
 
             Dim tabindex As Byte = 0
-            Dim translatorname As String
+            Dim translationName As String
 
             ' giveTab returning 0 is treated as the first tab. Tab numbers are 1-based, while the
             ' tab and biblefilename arrays are 0-based, hence the minus 1.
@@ -116,16 +116,16 @@ Partial Public Class Main
             Else
             End If
 
-            translatorname = CheckFolderandFile.biblefilename(tabindex - 1).TabName
+            translationName = CheckFolderandFile.biblefilename(tabindex - 1).TabName
 
             ' The two translations matched by name, and any with lan "r", get the prefix before
             ' the header. Only lan "r" adds the right-aligned, right-to-left message flags. All
             ' other translations put the header first.
-            If translatorname = "هزاره‌نو" Then
+            If translationName = "هزاره‌نو" Then
 
                 MsgBox(CheckFolderandFile.biblefilename(tabindex - 1).TabToolTip, MsgBoxStyle.Information, " اطلاعت مربوط به ترجمه " + tab(tabindex - 1).Header)
 
-            ElseIf translatorname = "قدیم" Then
+            ElseIf translationName = "قدیم" Then
 
                 MsgBox(CheckFolderandFile.biblefilename(tabindex - 1).TabToolTip, MsgBoxStyle.Information, " اطلاعت مربوط به ترجمه " + tab(tabindex - 1).Header)
 
@@ -338,7 +338,7 @@ Partial Public Class Main
         Dim result As System.Windows.Forms.DialogResult = fbd.ShowDialog()
         If result = System.Windows.Forms.DialogResult.OK Then
             pathRestore = fbd.SelectedPath
-            Me.Dispatcher.Invoke(New BackupDel(AddressOf Restorecopyfolder))
+            Me.Dispatcher.Invoke(New RestoreDel(AddressOf Restorecopyfolder))
         End If
 
     End Sub
