@@ -7,15 +7,15 @@ Public Class ImportNote
 
     Private Sub BrowsForImportFile_Click(ByVal sender As System.Object, ByVal e As System.Windows.RoutedEventArgs) Handles BrowsForImportFile.Click
 
-        Dim bpg As New System.Windows.Forms.OpenFileDialog()
+        Dim openDialog As New System.Windows.Forms.OpenFileDialog()
 
-        With bpg
+        With openDialog
             .Filter = "Export files (*.exp)|*.exp|All files (*.*)|*.*"
             .FilterIndex = 1
             .Title = "Open File Dialog"
         End With
 
-        If bpg.ShowDialog() = Windows.Forms.DialogResult.OK Then
+        If openDialog.ShowDialog() = Windows.Forms.DialogResult.OK Then
             Dim enc As String = ""
             Try
 
@@ -26,11 +26,11 @@ Public Class ImportNote
                     Dim msg As Byte = CByte(MsgBox("با انتخاب این گزینه تمامی یادداشت‌های نوشته شده توسط شما از بین خواهند رفت. آیا مطمئن هستید از انجام این عملیات؟", CType(MsgBoxStyle.YesNo + MsgBoxStyle.MsgBoxRight + MsgBoxStyle.MsgBoxRtlReading, MsgBoxStyle), "نرم‌افزار مژده"))
                     Select Case msg
                         Case MsgBoxResult.Yes
-                            EncryptFile.unlock(bpg.FileName)
+                            EncryptFile.unlock(openDialog.FileName)
                             Try
-                                AddexpTonote(bpg.FileName, True)
+                                AddexpTonote(openDialog.FileName, True)
                             Finally
-                                EncryptFile.unlock(bpg.FileName)
+                                EncryptFile.unlock(openDialog.FileName)
                             End Try
                         Case MsgBoxResult.No
                             Exit Sub
@@ -40,11 +40,11 @@ Public Class ImportNote
                 ' One of the two options is always checked (adding is the default), so the
                 ' success message below follows an import.
                 If notReplace.IsChecked Then
-                    EncryptFile.unlock(bpg.FileName)
+                    EncryptFile.unlock(openDialog.FileName)
                     Try
-                        AddexpTonote(bpg.FileName, False)
+                        AddexpTonote(openDialog.FileName, False)
                     Finally
-                        EncryptFile.unlock(bpg.FileName)
+                        EncryptFile.unlock(openDialog.FileName)
                     End Try
                 End If
 
@@ -55,87 +55,86 @@ Public Class ImportNote
                 MsgBox(ex.Message, CType(MsgBoxStyle.MsgBoxRight + MsgBoxStyle.MsgBoxRtlReading, MsgBoxStyle), "Brariren")
             End Try
         End If
-        bpg.Dispose()
-        bpg = Nothing
+        openDialog.Dispose()
+        openDialog = Nothing
 
     End Sub
 
     ''' <summary>
     ''' Merges every row of the file at path into the local notes table, one chapter at a time.
-    ''' result True overwrites a matching chapter; False appends the imported note below a
+    ''' With overwrite True a matching chapter is replaced; False appends the imported note below a
     ''' separator.
     ''' </summary>
-    Sub AddexpTonote(ByVal path As String, ByVal result As Boolean)
-        Dim myconSource As ADODB.Connection = New ADODB.Connection
-        Dim myconDest As ADODB.Connection = New ADODB.Connection
+    Sub AddexpTonote(ByVal path As String, ByVal overwrite As Boolean)
+        Dim noteConnection As ADODB.Connection = New ADODB.Connection
+        Dim importConnection As ADODB.Connection = New ADODB.Connection
         Dim myconnection As String
-        Dim myDestCommand As ADODB.Recordset = New ADODB.Recordset
-        Dim mysrcCommand As ADODB.Recordset = New ADODB.Recordset
+        Dim noteRows As ADODB.Recordset = New ADODB.Recordset
+        Dim importRows As ADODB.Recordset = New ADODB.Recordset
 
         Dim strSQL As String = String.Empty
         myconnection = String.Empty
         'Note
         EncryptFile.unlock(System.AppDomain.CurrentDomain.BaseDirectory & "brariren\data\Note.dat")
         myconnection = "PROVIDER=Microsoft.Jet.OLEDB.4.0;DATA SOURCE=" & System.AppDomain.CurrentDomain.BaseDirectory & "brariren\data\Note.dat"
-        ' myconSource is the local Note.dat, which receives rows; myconDest is the chosen import
-        ' file, which is read.
+        ' Rows are read from the chosen import file and written to the local Note.dat.
         Try
-            myconSource.Open(myconnection)
+            noteConnection.Open(myconnection)
 
             myconnection = "PROVIDER=Microsoft.Jet.OLEDB.4.0;DATA SOURCE=" & path
-            myconDest.Open(myconnection)
+            importConnection.Open(myconnection)
 
             strSQL = " SELECT *  FROM  Bible  "
             ' A keyset cursor is needed so RecordCount gives the real row count that bounds the
             ' loop below.
-            mysrcCommand.Open(strSQL, myconDest, ADODB.CursorTypeEnum.adOpenKeyset, ADODB.LockTypeEnum.adLockOptimistic)
+            importRows.Open(strSQL, importConnection, ADODB.CursorTypeEnum.adOpenKeyset, ADODB.LockTypeEnum.adLockOptimistic)
 
-            For i As Integer = 1 To mysrcCommand.RecordCount
+            For i As Integer = 1 To importRows.RecordCount
                 ' Matching is by Book and Chapter only, so the imported Verse replaces the local
                 ' one; if several local rows match, only the first is changed.
-                strSQL = " SELECT *  FROM  Bible where ( Book =" & CLng(mysrcCommand.Fields("Book").Value) & ")" & " And " & "( Chapter =" & CLng(mysrcCommand.Fields("Chapter").Value) & ")"
-                myDestCommand.Open(strSQL, myconSource, ADODB.CursorTypeEnum.adOpenKeyset, ADODB.LockTypeEnum.adLockOptimistic)
-                If myDestCommand.RecordCount = 0 Then
+                strSQL = " SELECT *  FROM  Bible where ( Book =" & CLng(importRows.Fields("Book").Value) & ")" & " And " & "( Chapter =" & CLng(importRows.Fields("Chapter").Value) & ")"
+                noteRows.Open(strSQL, noteConnection, ADODB.CursorTypeEnum.adOpenKeyset, ADODB.LockTypeEnum.adLockOptimistic)
+                If noteRows.RecordCount = 0 Then
 
-                    myDestCommand.AddNew()
-                    myDestCommand.Fields("Book").Value = mysrcCommand.Fields("Book").Value
-                    myDestCommand.Fields("Chapter").Value = mysrcCommand.Fields("Chapter").Value
-                    myDestCommand.Fields("Verse").Value = mysrcCommand.Fields("Verse").Value
-                    myDestCommand.Fields("Note").Value = mysrcCommand.Fields("Note").Value
+                    noteRows.AddNew()
+                    noteRows.Fields("Book").Value = importRows.Fields("Book").Value
+                    noteRows.Fields("Chapter").Value = importRows.Fields("Chapter").Value
+                    noteRows.Fields("Verse").Value = importRows.Fields("Verse").Value
+                    noteRows.Fields("Note").Value = importRows.Fields("Note").Value
 
-                    myDestCommand.Update()
+                    noteRows.Update()
                 Else
-                    If result Then
+                    If overwrite Then
 
-                        myDestCommand.Fields("Book").Value = mysrcCommand.Fields("Book").Value
-                        myDestCommand.Fields("Chapter").Value = mysrcCommand.Fields("Chapter").Value
-                        myDestCommand.Fields("Verse").Value = mysrcCommand.Fields("Verse").Value
-                        myDestCommand.Fields("Note").Value = mysrcCommand.Fields("Note").Value
+                        noteRows.Fields("Book").Value = importRows.Fields("Book").Value
+                        noteRows.Fields("Chapter").Value = importRows.Fields("Chapter").Value
+                        noteRows.Fields("Verse").Value = importRows.Fields("Verse").Value
+                        noteRows.Fields("Note").Value = importRows.Fields("Note").Value
 
-                        myDestCommand.Update()
+                        noteRows.Update()
                     Else
 
-                        myDestCommand.Fields("Book").Value = mysrcCommand.Fields("Book").Value
-                        myDestCommand.Fields("Chapter").Value = mysrcCommand.Fields("Chapter").Value
-                        myDestCommand.Fields("Verse").Value = mysrcCommand.Fields("Verse").Value
+                        noteRows.Fields("Book").Value = importRows.Fields("Book").Value
+                        noteRows.Fields("Chapter").Value = importRows.Fields("Chapter").Value
+                        noteRows.Fields("Verse").Value = importRows.Fields("Verse").Value
                         ' Local "A" and imported "B" become "A", CR, ten dashes, CR, "B".
-                        myDestCommand.Fields("Note").Value = myDestCommand.Fields("Note").Value + vbCr + "----------" + vbCr + mysrcCommand.Fields("Note").Value
+                        noteRows.Fields("Note").Value = noteRows.Fields("Note").Value + vbCr + "----------" + vbCr + importRows.Fields("Note").Value
 
-                        myDestCommand.Update()
+                        noteRows.Update()
                     End If
                 End If
-                mysrcCommand.MoveNext()
+                importRows.MoveNext()
                 ' The recordset must be closed before it is reopened with the next chapter's query.
-                myDestCommand.Close()
+                noteRows.Close()
 
             Next
-            mysrcCommand.Close()
+            importRows.Close()
         Finally
             ' Both files are closed and Note.dat is scrambled again even when the import fails;
             ' the caller scrambles the import file again and reports the error.
-            If myconSource.State = ADODB.ObjectStateEnum.adStateOpen Then myconSource.Close()
+            If noteConnection.State = ADODB.ObjectStateEnum.adStateOpen Then noteConnection.Close()
 
-            If myconDest.State = ADODB.ObjectStateEnum.adStateOpen Then myconDest.Close()
+            If importConnection.State = ADODB.ObjectStateEnum.adStateOpen Then importConnection.Close()
 
 
             EncryptFile.unlock(System.AppDomain.CurrentDomain.BaseDirectory & "brariren\data\Note.dat")
