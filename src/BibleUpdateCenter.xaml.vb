@@ -77,20 +77,20 @@ Public Class BibleUpdateCenter
             debug = False
             logined = False
             targetFileName = Nothing
-            Dim ftpres As New FTPLib.FTP()
-            ftpres.Connect(Variable.remoteHost, Variable.remoteUser, Variable.remotePass)
-            ftpres.ChangeDir(remotePath)
+            Dim client As New FTPLib.FTP()
+            client.Connect(Variable.remoteHost, Variable.remoteUser, Variable.remotePass)
+            client.ChangeDir(remotePath)
             perc = 0
-            ftpres.OpenDownload("Brariren\bible\", "bible.idx", True)
+            client.OpenDownload("Brariren\bible\", "bible.idx", True)
 
-            While ftpres.DoDownload() > 0
+            While client.DoDownload() > 0
                 ' "/" is floating division in VB, and CInt rounds the result. For example, 1 of 3
                 ' bytes gives 33.33, which becomes 33, and 512 of 1024 gives 50.
-                Me.perc = (ftpres.BytesTotal * 100 / ftpres.FileSize)
+                Me.perc = (client.BytesTotal * 100 / client.FileSize)
                 ' The progress bar belongs to the UI thread. Invoke runs the update there and
                 ' blocks this loop until it finishes.
-                Dispatcher.Invoke(New Updatedelegate(AddressOf FILLDownloadbar), CInt(ftpres.BytesTotal * 100 / ftpres.FileSize))
-                Console.Write("Downloading: {0}/{1} {2}%", ftpres.BytesTotal, ftpres.FileSize, perc & vbCr)
+                Dispatcher.Invoke(New Updatedelegate(AddressOf FILLDownloadbar), CInt(client.BytesTotal * 100 / client.FileSize))
+                Console.Write("Downloading: {0}/{1} {2}%", client.BytesTotal, client.FileSize, perc & vbCr)
                 Console.Out.Flush()
             End While
             Console.WriteLine("")
@@ -315,15 +315,15 @@ Public Class BibleUpdateCenter
     Public Sub downloadbible(ByVal strItem As Object)
         Try
             Dispatcher.Invoke(New DisableDownload(AddressOf DisableDownloadButton))
-            Dim ftpres As New FTPLib.FTP()
-            ftpres.Connect(Variable.remoteHost, Variable.remoteUser, Variable.remotePass)
-            ftpres.ChangeDir(remotePath)
-            ftpres.OpenDownload("brariren\bible\", strItem & ".bem", True)
+            Dim client As New FTPLib.FTP()
+            client.Connect(Variable.remoteHost, Variable.remoteUser, Variable.remotePass)
+            client.ChangeDir(remotePath)
+            client.OpenDownload("brariren\bible\", strItem & ".bem", True)
 
-            While ftpres.DoDownload() > 0
-                Me.perc = (ftpres.BytesTotal * 100 / ftpres.FileSize)
-                Dispatcher.Invoke(New DownloadFilesDelegate(AddressOf FILLDownloadbar), CInt(ftpres.BytesTotal * 100 / ftpres.FileSize))
-                Console.Write("Downloading: {0}/{1} {2}%", ftpres.BytesTotal, ftpres.FileSize, perc & vbCr)
+            While client.DoDownload() > 0
+                Me.perc = (client.BytesTotal * 100 / client.FileSize)
+                Dispatcher.Invoke(New DownloadFilesDelegate(AddressOf FILLDownloadbar), CInt(client.BytesTotal * 100 / client.FileSize))
+                Console.Write("Downloading: {0}/{1} {2}%", client.BytesTotal, client.FileSize, perc & vbCr)
                 Console.Out.Flush()
             End While
             Console.WriteLine("")
@@ -372,9 +372,9 @@ Public Class BibleUpdateCenter
         Dim adoRS As ADODB.Recordset = New ADODB.Recordset
         Dim strsql As String = String.Empty
         Dim strConnection As String = String.Empty
-        Dim idName As String = Nothing
-        Dim idNameFile As String = Nothing
-        Dim idNamecomment As String = Nothing
+        Dim nameFile As String = Nothing
+        Dim fileId As String = Nothing
+        Dim comment As String = Nothing
         EncryptFile.unlock(AppDomain.CurrentDomain.BaseDirectory & "brariren\bible\bible.idx")
 
         strConnection = "PROVIDER=Microsoft.Jet.OLEDB.4.0;DATA SOURCE=" & AppDomain.CurrentDomain.BaseDirectory & "brariren\bible\bible.idx"
@@ -385,9 +385,9 @@ Public Class BibleUpdateCenter
 
         For i = 1 To adoRS.RecordCount
 
-            idName = Trim(adoRS.Fields("NameFile").Value)
-            idNameFile = Trim(adoRS.Fields("ID").Value)
-            idNamecomment = Trim(adoRS.Fields("comment").Value)
+            nameFile = Trim(adoRS.Fields("NameFile").Value)
+            fileId = Trim(adoRS.Fields("ID").Value)
+            comment = Trim(adoRS.Fields("comment").Value)
         Next i
         adoRS.Close()
         adoConn.Close()
@@ -400,9 +400,9 @@ Public Class BibleUpdateCenter
         adoRS.Open(strsql, adoConn, ADODB.CursorTypeEnum.adOpenKeyset, ADODB.LockTypeEnum.adLockOptimistic)
 
         adoRS.AddNew()
-        adoRS.Fields("NameFile").Value = idName
-        adoRS.Fields("ID").Value = idNameFile
-        adoRS.Fields("comment").Value = idNamecomment
+        adoRS.Fields("NameFile").Value = nameFile
+        adoRS.Fields("ID").Value = fileId
+        adoRS.Fields("comment").Value = comment
         adoRS.Update()
         adoRS.Close()
         adoConn.Close()
