@@ -96,9 +96,9 @@ Partial Public Class CommentaryUpdateCenter
             System.Console.WriteLine("")
             Me.Dispatcher.Invoke(New EnableDownload(AddressOf EnableDownloadButton))
             Me.Dispatcher.Invoke(New checknewfile(AddressOf checknewfileforupdate))
-        Catch ac As Exception
-            System.Console.WriteLine(ac.Message)
-            Me.Dispatcher.Invoke(New DownloadError(AddressOf DownloadFailed), ac.Message)
+        Catch ex As Exception
+            System.Console.WriteLine(ex.Message)
+            Me.Dispatcher.Invoke(New DownloadError(AddressOf DownloadFailed), ex.Message)
         End Try
     End Sub
     Protected Delegate Sub Updatedelegate(ByVal progress As Integer)
@@ -143,7 +143,7 @@ Partial Public Class CommentaryUpdateCenter
                 Me.Dispatcher.Invoke(New DisableDownload(AddressOf DisableDownloadButton))
                 Exit Sub
             End If
-        Catch ex3 As Exception
+        Catch ex As Exception
 
         End Try
     End Sub
@@ -284,7 +284,7 @@ Partial Public Class CommentaryUpdateCenter
                 MsgBox("برقراری ارتباط با سرور‌های وب‌سایت مژده، امکان پذیر نمی‌باشد. لطفا کانکشن اینترنت خود را بررسی کنید. در ایران وب سایت مژده فیلتر می‌باشد، لطفا از VPN استفاده کنید و یا از طریق وب‌سایت www.downloads.example فایل‌های مورد نظر خود را دانلود کنید.", MsgBoxStyle.MsgBoxRight Or MsgBoxStyle.MsgBoxRtlReading, "نرم‌افزار مژده")
                 Exit Sub
             End If
-        Catch ex13 As Exception
+        Catch ex As Exception
             MsgBox("برقراری ارتباط با سرور‌های وب‌سایت مژده، امکان پذیر نمی‌باشد. لطفا کانکشن اینترنت خود را بررسی کنید. در ایران وب سایت مژده فیلتر می‌باشد، لطفا از VPN استفاده کنید و یا از طریق وب‌سایت www.downloads.example فایل‌های مورد نظر خود را دانلود کنید.", MsgBoxStyle.MsgBoxRight Or MsgBoxStyle.MsgBoxRtlReading, "نرم‌افزار مژده")
             Me.Close()
         End Try
@@ -343,8 +343,8 @@ Partial Public Class CommentaryUpdateCenter
         Dim strSQL As String = String.Empty
         Dim connStr As String = String.Empty
         Dim NameFile As String = Nothing
-        Dim NameHesabe As String = Nothing
-        Dim AddressFile As String = Nothing
+        Dim fileId As String = Nothing
+        Dim comment As String = Nothing
 
         unlock(AppDomain.CurrentDomain.BaseDirectory & "brariren\commentary\commentary.idx")
         connStr = "PROVIDER=Microsoft.Jet.OLEDB.4.0;DATA SOURCE=" & AppDomain.CurrentDomain.BaseDirectory & "brariren\commentary\commentary.idx"
@@ -355,8 +355,8 @@ Partial Public Class CommentaryUpdateCenter
         Dim i As Integer
         For i = 1 To cmd.RecordCount
             NameFile = Trim(cmd.Fields("NameFile").Value)
-            NameHesabe = Trim(cmd.Fields("ID").Value)
-            AddressFile = Trim(cmd.Fields("comment").Value)
+            fileId = Trim(cmd.Fields("ID").Value)
+            comment = Trim(cmd.Fields("comment").Value)
 
         Next
         cmd.Close()
@@ -369,8 +369,8 @@ Partial Public Class CommentaryUpdateCenter
         cmd.Open(strSQL, cn, CursorTypeEnum.adOpenKeyset, LockTypeEnum.adLockOptimistic)
         cmd.AddNew()
         cmd.Fields("NameFile").Value = NameFile
-        cmd.Fields("ID").Value = NameHesabe
-        cmd.Fields("comment").Value = AddressFile
+        cmd.Fields("ID").Value = fileId
+        cmd.Fields("comment").Value = comment
 
         cmd.Update()
         cmd.Close()
@@ -407,7 +407,7 @@ Partial Public Class CommentaryUpdateCenter
                 MsgBox("برقراری ارتباط با سرور‌های وب‌سایت مژده، امکان پذیر نمی‌باشد. لطفا کانکشن اینترنت خود را بررسی کنید. در ایران وب سایت مژده فیلتر می‌باشد، لطفا از VPN استفاده کنید و یا از طریق وب‌سایت www.downloads.example فایل‌های مورد نظر خود را دانلود کنید.", MsgBoxStyle.MsgBoxRight Or MsgBoxStyle.MsgBoxRtlReading, "نرم‌افزار مژده")
                 Exit Sub
             End If
-        Catch e1 As Exception
+        Catch ex As Exception
             MsgBox("برقراری ارتباط با سرور‌های وب‌سایت مژده، امکان پذیر نمی‌باشد. لطفا کانکشن اینترنت خود را بررسی کنید. در ایران وب سایت مژده فیلتر می‌باشد، لطفا از VPN استفاده کنید و یا از طریق وب‌سایت www.downloads.example فایل‌های مورد نظر خود را دانلود کنید.", MsgBoxStyle.MsgBoxRight Or MsgBoxStyle.MsgBoxRtlReading, "نرم‌افزار مژده")
             Me.Close()
         End Try
