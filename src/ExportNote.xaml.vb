@@ -158,11 +158,11 @@ Partial Public Class ExportNote
     'copy notes of selected books from note.mdb into exported note
     Private Sub Distinctnote(path As String)
         Dim cnconections As New ADODB.Connection
-        Dim cnconlocall As New ADODB.Connection
+        Dim exportConnection As New ADODB.Connection
 
 
-        Dim rscopyfromlocall As New ADODB.Recordset
-        Dim rscopytolocal As New ADODB.Recordset
+        Dim noteRows As New ADODB.Recordset
+        Dim exportRows As New ADODB.Recordset
         Dim sqlstatment As String = String.Empty
 
         Dim constringConection As String = String.Empty
@@ -176,7 +176,7 @@ Partial Public Class ExportNote
             cnconections.Open(constringConection)
 
             constringConection = "PROVIDER=Microsoft.Jet.OLEDB.4.0;DATA SOURCE=" & path
-            cnconlocall.Open(constringConection)
+            exportConnection.Open(constringConection)
 
 
             For Each selecteditems As Object In ListNote.SelectedItems
@@ -186,40 +186,40 @@ Partial Public Class ExportNote
                 ' The book number goes into the SQL unquoted, so selectbooknumber_FA must return a
                 ' number.
                 sqlstatment = " SELECT *   FROM  Bible where ( Book =" & BibleChapterandVerseInfo.selectbooknumber_FA(Trim(selitm)) & ")"
-                rscopyfromlocall.Open(sqlstatment, cnconections, ADODB.CursorTypeEnum.adOpenKeyset, ADODB.LockTypeEnum.adLockOptimistic)
+                noteRows.Open(sqlstatment, cnconections, ADODB.CursorTypeEnum.adOpenKeyset, ADODB.LockTypeEnum.adLockOptimistic)
 
 
                 sqlstatment = " SELECT *  FROM  Bible  "
 
                 ' Reopened for each book; AddNew appends, so notes from earlier books stay.
-                rscopytolocal.Open(sqlstatment, cnconlocall, ADODB.CursorTypeEnum.adOpenKeyset, ADODB.LockTypeEnum.adLockOptimistic)
+                exportRows.Open(sqlstatment, exportConnection, ADODB.CursorTypeEnum.adOpenKeyset, ADODB.LockTypeEnum.adLockOptimistic)
 
-                For i As Integer = 1 To rscopyfromlocall.RecordCount
+                For i As Integer = 1 To noteRows.RecordCount
 
 
-                    rscopytolocal.AddNew()
+                    exportRows.AddNew()
 
                     ' Only these four columns are copied; any other column in a new row keeps its
                     ' default.
-                    rscopytolocal.Fields("Book").Value = rscopyfromlocall.Fields("Book").Value
-                    rscopytolocal.Fields("Chapter").Value = rscopyfromlocall.Fields("Chapter").Value
-                    rscopytolocal.Fields("Verse").Value = rscopyfromlocall.Fields("Verse").Value
-                    rscopytolocal.Fields("Note").Value = rscopyfromlocall.Fields("Note").Value
-                    rscopytolocal.Update()
+                    exportRows.Fields("Book").Value = noteRows.Fields("Book").Value
+                    exportRows.Fields("Chapter").Value = noteRows.Fields("Chapter").Value
+                    exportRows.Fields("Verse").Value = noteRows.Fields("Verse").Value
+                    exportRows.Fields("Note").Value = noteRows.Fields("Note").Value
+                    exportRows.Update()
 
-                    rscopyfromlocall.MoveNext()
+                    noteRows.MoveNext()
 
 
                 Next
-                rscopyfromlocall.Close()
-                rscopytolocal.Close()
+                noteRows.Close()
+                exportRows.Close()
 
 
             Next
         Finally
             ' Closed and scrambled again on every path, as ReadExportNote does.
             If cnconections.State = ADODB.ObjectStateEnum.adStateOpen Then cnconections.Close()
-            If cnconlocall.State = ADODB.ObjectStateEnum.adStateOpen Then cnconlocall.Close()
+            If exportConnection.State = ADODB.ObjectStateEnum.adStateOpen Then exportConnection.Close()
             EncryptFile.unlock(System.AppDomain.CurrentDomain.BaseDirectory & "brariren\data\Note.dat")
         End Try
 
@@ -230,7 +230,7 @@ Partial Public Class ExportNote
 
         Dim cnconections As New ADODB.Connection
 
-        Dim rscopyfromlocall As New ADODB.Recordset
+        Dim exportRows As New ADODB.Recordset
 
         Dim sqlstatment As String = String.Empty
 
@@ -243,23 +243,23 @@ Partial Public Class ExportNote
 
 
         sqlstatment = " SELECT *  FROM  Bible"
-        rscopyfromlocall.Open(sqlstatment, cnconections, ADODB.CursorTypeEnum.adOpenKeyset, ADODB.LockTypeEnum.adLockOptimistic)
+        exportRows.Open(sqlstatment, cnconections, ADODB.CursorTypeEnum.adOpenKeyset, ADODB.LockTypeEnum.adLockOptimistic)
 
-        For i As Integer = 1 To rscopyfromlocall.RecordCount
+        For i As Integer = 1 To exportRows.RecordCount
 
 
             ' The note is wrapped as header, CR, ten dashes, CR, old note, CR, ten dashes, using
             ' CR alone with no line feed. The date and time follow the current culture. Every row
             ' is stamped, so this must run only once on a fresh copy.
-            rscopyfromlocall.Fields("Note").Value = " این متن توسط آقای " & NameofNoteAuthor.Text & " در تاریخ " & Today.Date & " - " & TimeOfDay & " آماده شده و برای شما ارسال شده‌ است. " & Microsoft.VisualBasic.Chr(13) & "----------" & Microsoft.VisualBasic.Chr(13) & rscopyfromlocall.Fields("Note").Value & Microsoft.VisualBasic.Chr(13) & "----------"
+            exportRows.Fields("Note").Value = " این متن توسط آقای " & NameofNoteAuthor.Text & " در تاریخ " & Today.Date & " - " & TimeOfDay & " آماده شده و برای شما ارسال شده‌ است. " & Microsoft.VisualBasic.Chr(13) & "----------" & Microsoft.VisualBasic.Chr(13) & exportRows.Fields("Note").Value & Microsoft.VisualBasic.Chr(13) & "----------"
 
-            rscopyfromlocall.Update()
+            exportRows.Update()
 
-            rscopyfromlocall.MoveNext()
+            exportRows.MoveNext()
 
 
         Next
-        rscopyfromlocall.Close()
+        exportRows.Close()
 
 
         cnconections.Close()
