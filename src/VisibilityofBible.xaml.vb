@@ -8,25 +8,25 @@ Public Class VisibilityofBible
     Private Sub btnShowBible_click(sender As Object, e As RoutedEventArgs) Handles btnShowBible.Click
 
         Try
-            Dim a As String = ""
+            Dim fileName As String = ""
 
             ' If nothing is selected this throws, and the empty Catch leaves both lists and files
             ' unchanged.
-            Dim bb As String = HiddenBible.SelectedValue.ToString()
+            Dim translationName As String = HiddenBible.SelectedValue.ToString()
             Dim i As Integer = HiddenBible.SelectedIndex
 
             For j = LBound(CheckFolderandFile.biblefilenameVisibility) To UBound(CheckFolderandFile.biblefilenameVisibility) - 1
 
                 If CheckFolderandFile.biblefilenameVisibility(j).TabName = HiddenBible.SelectedItem.ToString() Then
-                    a = CheckFolderandFile.biblefilenameVisibility(j).FileName
+                    fileName = CheckFolderandFile.biblefilenameVisibility(j).FileName
                 End If
             Next
-            Dim d() As String
-            d = Split(a, ".")
+            Dim nameParts() As String
+            nameParts = Split(fileName, ".")
             ' RenameFile takes only the new name, not a path. The new name keeps the text before
             ' the first dot, so "abc.bemx" becomes "abc.bem".
-            My.Computer.FileSystem.RenameFile(AppDomain.CurrentDomain.BaseDirectory & "brariren\bible\" & a, d(0) & ".bem")
-            ShowBible.Items.Add(bb)
+            My.Computer.FileSystem.RenameFile(AppDomain.CurrentDomain.BaseDirectory & "brariren\bible\" & fileName, nameParts(0) & ".bem")
+            ShowBible.Items.Add(translationName)
             HiddenBible.Items.RemoveAt(HiddenBible.Items.IndexOf(HiddenBible.SelectedItem))
             CheckFolderandFile.fillSoftwarefile(AppDomain.CurrentDomain.BaseDirectory & "brariren\" & CheckFolderandFile.folderpath(0), ".bem", 4)
             change = True
@@ -39,11 +39,11 @@ Public Class VisibilityofBible
         Try
 
 
-        Dim a As String = ""
-        Dim bb As String = ShowBible.SelectedValue.ToString()
+        Dim fileName As String = ""
+        Dim translationName As String = ShowBible.SelectedValue.ToString()
         Dim i As Byte = ShowBible.SelectedIndex
         ' This one translation is matched by its literal name and can never be hidden.
-        If bb = "قدیم" Then
+        If translationName = "قدیم" Then
 
             MsgBox("شما نمی‌توانید این ترجمه را غیر فعال کنید", MsgBoxStyle.MsgBoxRight + MsgBoxStyle.MsgBoxRtlReading, "نرم‌افزار مژده")
             Exit Sub
@@ -51,13 +51,13 @@ Public Class VisibilityofBible
         For j = LBound(CheckFolderandFile.biblefilename) To UBound(CheckFolderandFile.biblefilename) - 1
 
             If CheckFolderandFile.biblefilename(j).TabName = ShowBible.SelectedItem.ToString() Then
-                a = CheckFolderandFile.biblefilename(j).FileName
+                fileName = CheckFolderandFile.biblefilename(j).FileName
             End If
         Next
 
             ' Appending "x" turns ".bem" into ".bemx", which moves the file into the hidden set.
-            My.Computer.FileSystem.RenameFile(AppDomain.CurrentDomain.BaseDirectory & "brariren\bible\" & a, a & "x")
-            HiddenBible.Items.Add(bb)
+            My.Computer.FileSystem.RenameFile(AppDomain.CurrentDomain.BaseDirectory & "brariren\bible\" & fileName, fileName & "x")
+            HiddenBible.Items.Add(translationName)
         ShowBible.Items.RemoveAt(ShowBible.Items.IndexOf(ShowBible.SelectedItem))
         CheckFolderandFile.fillSoftwarefileVisibility(AppDomain.CurrentDomain.BaseDirectory & "brariren\" & CheckFolderandFile.folderpath(0), ".bemx", 5)
         change = True
@@ -108,7 +108,7 @@ Public Class VisibilityofBible
                 sqlstring = "SELECT * FROM info"
                 With sqlRS
 
-                    .Open((sqlstring), sqlconn, ADODB.CursorTypeEnum.adOpenKeyset, ADODB.LockTypeEnum.adLockOptimistic)
+                    .Open(sqlstring, sqlconn, ADODB.CursorTypeEnum.adOpenKeyset, ADODB.LockTypeEnum.adLockOptimistic)
                 End With
 
                 ' RecordCount gives a real count here because the cursor is a keyset cursor.
