@@ -20,20 +20,20 @@ Public Partial Class AboutUs
 
             ' Both files are read beside the program, where Aboutus.rtf is downloaded, whatever
             ' the working directory.
-            Dim License As String = AppDomain.CurrentDomain.BaseDirectory & "License agreement.rtf"
+            Dim licensePath As String = AppDomain.CurrentDomain.BaseDirectory & "License agreement.rtf"
 
             ' A missing file raises nothing; the box stays empty.
-            If File.Exists(License) Then
-                Using fs As FileStream = New FileStream(License, FileMode.Open, FileAccess.Read)
-                    Dim range As New System.Windows.Documents.TextRange(la.Document.ContentStart, la.Document.ContentEnd)
+            If File.Exists(licensePath) Then
+                Using fs As FileStream = New FileStream(licensePath, FileMode.Open, FileAccess.Read)
+                    Dim range As New System.Windows.Documents.TextRange(LicenseText.Document.ContentStart, LicenseText.Document.ContentEnd)
                     range.Load(fs, System.Windows.DataFormats.Rtf)
                 End Using
             End If
-            Dim Main As String = AppDomain.CurrentDomain.BaseDirectory & "Aboutus.rtf"
+            Dim aboutUsPath As String = AppDomain.CurrentDomain.BaseDirectory & "Aboutus.rtf"
 
-            If File.Exists(Main) Then
-                Using fs As FileStream = New FileStream(Main, FileMode.Open, FileAccess.Read)
-                    Dim range As New System.Windows.Documents.TextRange(au.Document.ContentStart, au.Document.ContentEnd)
+            If File.Exists(aboutUsPath) Then
+                Using fs As FileStream = New FileStream(aboutUsPath, FileMode.Open, FileAccess.Read)
+                    Dim range As New System.Windows.Documents.TextRange(AboutUsText.Document.ContentStart, AboutUsText.Document.ContentEnd)
                     range.Load(fs, System.Windows.DataFormats.Rtf)
                 End Using
 
