@@ -54,9 +54,9 @@ Public Class NoteList
         lastbook = BibleChapterandVerseInfo.selectbooknumber_FA(NoteBook.SelectedItem)
     End Sub
     ''' <summary>
-    ''' b is the book number as stored in the Book column.
+    ''' bookNo is the book number as stored in the Book column.
     ''' </summary>
-    Private Sub AddNoteChapter(ByVal b As Byte)
+    Private Sub AddNoteChapter(ByVal bookNo As Byte)
         Try
             NoteChapter.Items.Clear()
             Dim Connection = New ADODB.Connection
@@ -68,7 +68,7 @@ Public Class NoteList
             EncryptFile.unlock(AppDomain.CurrentDomain.BaseDirectory + "brariren\data\Note.dat")
             myopen = "PROVIDER=Microsoft.Jet.OLEDB.4.0;DATA SOURCE=" & AppDomain.CurrentDomain.BaseDirectory & "brariren\data\Note.dat"
             Connection.Open(myopen)
-            tempsql = " SELECT * FROM  Bible where ( Book = " & b & ")"
+            tempsql = " SELECT * FROM  Bible where ( Book = " & bookNo & ")"
             rs.Open(tempsql, Connection, ADODB.CursorTypeEnum.adOpenKeyset, ADODB.LockTypeEnum.adLockOptimistic)
             ' One list entry is added per matching row.
             For count As Integer = 1 To rs.RecordCount
@@ -153,17 +153,17 @@ Public Class NoteList
     End Sub
 
     Private Sub DeleteNote_Click(ByVal sender As System.Object, ByVal e As System.Windows.RoutedEventArgs) Handles DeleteNote.Click
-        Dim numberr As Byte
+        Dim answer As Byte
 
         Try
             ' The ChrW(&H200C) zero-width non-joiner keeps the Persian words apart without a
             ' visible space.
-            numberr = CByte(MsgBox("با انتخاب این گزینه یادداشت" & ChrW(&H200C) & " نوشته شده توسط شما حذف خواهد شد. آیا مطمئن هستید ؟", MsgBoxStyle.YesNo + MsgBoxStyle.MsgBoxRight + MsgBoxStyle.MsgBoxRtlReading, "نرم" & ChrW(&H200C) & "افزار مژده"))
-            ' MsgBox returns 6 for Yes and 7 for No; only Yes deletes.
-            Select Case (numberr)
-                Case 6
+            answer = CByte(MsgBox("با انتخاب این گزینه یادداشت" & ChrW(&H200C) & " نوشته شده توسط شما حذف خواهد شد. آیا مطمئن هستید ؟", MsgBoxStyle.YesNo + MsgBoxStyle.MsgBoxRight + MsgBoxStyle.MsgBoxRtlReading, "نرم" & ChrW(&H200C) & "افزار مژده"))
+            ' Only Yes deletes.
+            Select Case (answer)
+                Case MsgBoxResult.Yes
                     DeleteNoteText()
-                Case 7
+                Case MsgBoxResult.No
 
             End Select
         Catch ex As Exception
