@@ -74,7 +74,7 @@ Partial Public Class BookIntrudoctionWindow
                 Dim txt As String = "brariren.html"
                 Dim Path As String = System.IO.Path.Combine(System.AppDomain.CurrentDomain.BaseDirectory, txt)
                 ' Uri needs an absolute path here, which is why BaseDirectory is combined in.
-                webBrowser1.Navigate(New Uri(Path))
+                IntroFrame.Navigate(New Uri(Path))
 
                 rs.MoveNext()
 

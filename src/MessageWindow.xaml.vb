@@ -4,11 +4,11 @@ Class MessageWindow
     Private Sub Add_Click(sender As Object, e As RoutedEventArgs) Handles Add.Click
         If My.Computer.Network.IsAvailable Then
             Try
-                Dim MessegeCommplite As String
+                Dim sentAt As String
                 Dim HeaderMessege As String = Subject.Text + vbCr
                 Dim BodyMessege As String = txtMessege.Text + vbCr
-                MessegeCommplite = Today.Date + vbCr + TimeOfDay
-                msgMessage.SaveMessage(HeaderMessege, BodyMessege, MessegeCommplite)
+                sentAt = Today.Date + vbCr + TimeOfDay
+                msgMessage.SaveMessage(HeaderMessege, BodyMessege, sentAt)
                 ' Each message gets a name of its own in the inbox, so none replaces another.
                 My.Computer.Network.UploadFile(AppDomain.CurrentDomain.BaseDirectory + "message.msg", "ftp://files.example/inbox/Message" & Guid.NewGuid().ToString("N") & ".msg", "<FTP_USER>", "<FTP_PASSWORD>", True, 500)
             Catch ex As Exception

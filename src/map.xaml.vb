@@ -12,7 +12,7 @@ Partial Public Class Map
     Private Sub Map_Loaded(sender As System.Object, e As System.Windows.RoutedEventArgs) Handles Me.Loaded
         Dim cnnNew As New Connection
         Dim rstNew As New Recordset
-        Dim CheckAllImportFile As Boolean = False
+        Dim mapMissing As Boolean = False
         Try
             ListMap.Items.Clear()
             ListMap.FlowDirection = FlowDirection.RightToLeft
@@ -33,7 +33,7 @@ Partial Public Class Map
                 If My.Computer.FileSystem.FileExists(namef) = True Then
                     ListMap.Items.Add(rstNew.Fields("NameFile").Value)
                 Else
-                    CheckAllImportFile = True
+                    mapMissing = True
                 End If
                 rstNew.MoveNext()
             Next
@@ -42,7 +42,7 @@ Partial Public Class Map
             EncryptFile.unlock(AppDomain.CurrentDomain.BaseDirectory & "brariren\map\index.idx")
             ' The user is warned before DeleteFileRecord removes the entries whose map file is
             ' missing.
-            If CheckAllImportFile = True Then
+            If mapMissing = True Then
                 MsgBox("در فایل‌های مربوط به نقشه مشکلی ایجاد شده است" & Chr(13) & " لطفا گزینه آپدیت نقشه‌ها را انتخاب کنید", MsgBoxStyle.Critical Or MsgBoxStyle.Question Or MsgBoxStyle.MsgBoxRight, "نرم‌افزار مژده")
                 DeleteFileRecord()
             End If
@@ -68,7 +68,7 @@ Partial Public Class Map
         cnnNew.Open(strConNew)
         strsqlNew = " SELECT * FROM  listfile"
         rstNew.Open(strsqlNew, cnnNew, CursorTypeEnum.adOpenKeyset, LockTypeEnum.adLockOptimistic)
-        Dim CheckAllImportFile As Boolean = False
+        Dim mapMissing As Boolean = False
         For i As Integer = 1 To rstNew.RecordCount
 
             Dim namef As String = AppDomain.CurrentDomain.BaseDirectory & "brariren\map\" & Trim(Str(rstNew.Fields("ID").Value)) & ".jpm"

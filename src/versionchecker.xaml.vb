@@ -47,15 +47,15 @@ Public Class VersionChecker
             logined = False
 
             targetFileName = Nothing
-            Dim FTP = New FTPLib.FTP
-            FTP.Connect(remoteHost, remoteUser, remotePass)
-            FTP.ChangeDir(remotePath)
+            Dim client = New FTPLib.FTP
+            client.Connect(remoteHost, remoteUser, remotePass)
+            client.ChangeDir(remotePath)
             perc = 0
-            FTP.OpenDownload(Nothing, "version.xml", True)
-            While FTP.DoDownload() > 0
-                perc = FTP.BytesTotal * 100 / FTP.FileSize
+            client.OpenDownload(Nothing, "version.xml", True)
+            While client.DoDownload() > 0
+                perc = client.BytesTotal * 100 / client.FileSize
                 Me.Dispatcher.Invoke(New Updatedelegate(AddressOf FILLDownloadbar), perc)
-                Console.Write("Downloading: {0}/{1} {2}%", FTP.BytesTotal, FTP.FileSize, perc & vbCr)
+                Console.Write("Downloading: {0}/{1} {2}%", client.BytesTotal, client.FileSize, perc & vbCr)
                 Console.Out.Flush()
             End While
             Console.WriteLine("")
