@@ -73,7 +73,7 @@ Public Class TabDocReader
     tabcount = giveTab
   End Function
 
-  Public Sub LoadMarkup(sender As Object, translatename As String, Book As Integer, chapter As Integer)
+  Public Sub LoadMarkup(sender As Object, tabNumber As String, Book As Integer, chapter As Integer)
     On Error Resume Next
     st = 0
     en = 0
@@ -88,7 +88,7 @@ Public Class TabDocReader
     cn.Open(conStr)
 
     ' Val turns the tab value into a number, so "2" gives 2 and non-numeric text gives 0.
-    sql = " SELECT * FROM  Overlay where ( translatetab =" & Val(translatename) & ") And ( book =" & Book & ") And ( chapter =" & chapter & ")"
+    sql = " SELECT * FROM  Overlay where ( translatetab =" & Val(tabNumber) & ") And ( book =" & Book & ") And ( chapter =" & chapter & ")"
     With rs
       .Open(sql, cn, ADODB.CursorTypeEnum.adOpenDynamic, ADODB.LockTypeEnum.adLockOptimistic)
     End With
