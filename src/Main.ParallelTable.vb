@@ -14,10 +14,10 @@ Partial Public Class Main
     Inherits System.Windows.Window
 
     ''' <summary>
-    ''' Builds the compare view for the current book and chapter in TextParallel. translationCount is the number of
-    ''' translations to show. A value of 1 writes the chapter as running text. Values 2 to 5 build a
-    ''' table with one column per translation, taken in order from Parallel1 to Parallel5. Any other
-    ''' value adds only the title and the credit line.
+    ''' Builds the compare view for the current book and chapter in TextParallel. translationCount
+    ''' is the number of translations to show. A value of 1 writes the chapter as running text.
+    ''' Values 2 to 5 build a table with one column per translation, taken in order from Parallel1
+    ''' to Parallel5. Any other value adds only the title and the credit line.
     ''' </summary>
     Public Sub CreateParallelTableb(ByRef translationCount As Byte)
         ' With On Error Resume Next, any failing statement is skipped and the next one runs. A
